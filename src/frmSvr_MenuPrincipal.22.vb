@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Data.SqlClient
-Imports System.Data.SqlDbType
+'Imports System.Data.SqlDbType
 Imports System.Drawing.Color
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
