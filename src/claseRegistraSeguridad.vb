@@ -13,7 +13,7 @@ Public Class claseRegistraSeguridad
     Public Sub Registra_Seguridad()
         Using cnn As New SqlConnection(modstrcnnBDSeg)
             cnn.Open()
-            Dim cmd As New SqlCommand("INSERT INTO SegBitacora (SegBitacora_Fec, SegBitacora_Usu, SegBitacora_Nom, SegBitacora_Tip, SegBitacora_Sis, SegBitacora_Act) VALUES (@Fec, @Usu, @Nom, @Tip, @Sis, @Act)", cnn)
+            Dim cmd As New SqlCommand("INSERT INTO SegBitacora (SegBitacora_Fecha, SegBitacora_Usuario, SegBitacora_Nombre, SegBitacora_Tipo, SegBitacora_Sistema, SegBitacora_Actividad) VALUES (@Fec, @Usu, @Nom, @Tip, @Sis, @Act)", cnn)
             cmd.Parameters.AddWithValue("@Fec", Now)
             cmd.Parameters.AddWithValue("@Usu", If(NumeroUsuario, ""))
             cmd.Parameters.AddWithValue("@Nom", If(NombreUsuario, ""))

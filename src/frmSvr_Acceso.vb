@@ -35,7 +35,7 @@ Public Class frmSvr_Acceso
         Try
             Using cnn As New SqlConnection(modstrcnnBDSeg)
                 cnn.Open()
-                Dim cmd As New SqlCommand("SELECT SegUsuarios_Nombre FROM SegUsuarios WHERE SegUsuarios_Clave = @Cve AND SegUsuarios_Psw = @Psw", cnn)
+                Dim cmd As New SqlCommand("SELECT SegUsuarios_Nombre FROM SegUsuarios WHERE SegUsuarios_Clave = @Cve AND SegUsuarios_Password = @Psw", cnn)
                 cmd.Parameters.AddWithValue("@Cve", modClaveUsuario)
                 cmd.Parameters.AddWithValue("@Psw", New EncDecMD5().EncryptPassword(txtPassword.Text))
                 Dim objNombre As Object = cmd.ExecuteScalar()
