@@ -85,4 +85,37 @@ Public Module Ayuda
         Dim ruta As String = Raiz & "/SierraDocs/Pdv/" & nombre
         Return If(IO.File.Exists(ruta), IO.File.ReadAllText(ruta), "")
     End Function
+
+    ''' <summary>
+    ''' Answers the program's modal windows while a job runs on this thread: the login gets the user
+    ''' and password given and is accepted; any other modal window (a message, a MessageBox) has its
+    ''' text kept in Vistos and is closed (a Yes/No box answers Yes unless respuestaNo).
+    ''' </summary>
+    Public Vistos As New List(Of String)
+    Private WithEvents Reloj As Windows.Forms.Timer
+    Private mUsuario, mClave As String
+    Private mNo As Boolean
+
+    Public Sub Responder(ByVal usuario As String, ByVal clave As String, Optional ByVal respuestaNo As Boolean = False)
+        mUsuario = usuario : mClave = clave : mNo = respuestaNo
+        Vistos.Clear()
+        If Reloj Is Nothing Then Reloj = New Windows.Forms.Timer With {.Interval = 100}
+        Reloj.Start()
+    End Sub
+
+    Private Sub Reloj_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Reloj.Tick
+        For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+            If Not f.Modal Then Continue For
+            If TypeOf f Is frmSvr_Acceso Then
+                Dim a As frmSvr_Acceso = CType(f, frmSvr_Acceso)
+                a.txtUsuario.Text = mUsuario
+                a.txtPassword.Text = mClave
+                a.btnAceptar.PerformClick()
+            Else
+                Vistos.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Windows.Forms.Control).Select(Function(c) c.Text)))
+                f.DialogResult = If(mNo, Windows.Forms.DialogResult.No, Windows.Forms.DialogResult.Yes)
+                f.Close()
+            End If
+        Next
+    End Sub
 End Module
