@@ -8,8 +8,8 @@ set -eu
 cd "$(dirname "$0")"
 export RAIZ=${RAIZ:-/p} PUERTO=${PUERTO:-14330} SMTP_PUERTO=${SMTP_PUERTO:-2525}
 export programfiles=$RAIZ/Archivos MONO_IOMAP=all LANG=es_MX.UTF-8
-VENTA="$programfiles/Punto de Venta"
-mkdir -p "$RAIZ/Pos" "$RAIZ/SierraBD/Pdv" "$RAIZ/SierraDocs/Pdv" "$RAIZ/Pruebas" "$RAIZ/Sql" "$VENTA" "$programfiles/Business Objects/Common/2.8/bin"
+VENTA="$programfiles/Sistemas SIERRA/Punto de Venta" UTILES="$programfiles/Utilerias SIERRA/Utilerias de Base de Datos SQL"
+mkdir -p "$RAIZ/Pos" "$RAIZ/SierraBD/Pdv" "$RAIZ/SierraDocs/Pdv" "$RAIZ/Pruebas" "$RAIZ/Sql" "$VENTA" "$UTILES" "$programfiles/Business Objects/Common/2.8/bin"
 (
   flock 9
   for p in tests/SvrPdv.Tests/SvrPdv.Tests.vbproj stubs/SqlServer/SqlServer.vbproj stubs/Programas/Programas.vbproj; do
@@ -20,7 +20,8 @@ mkdir -p "$RAIZ/Pos" "$RAIZ/SierraBD/Pdv" "$RAIZ/SierraDocs/Pdv" "$RAIZ/Pruebas"
   cp -r stubs/SqlServer/bin/Debug/. "$RAIZ/Sql/"
   cp src/Sql/*.sql "$RAIZ/Sql/"
   for p in VtaPdv ImpPdv CiePdv; do cp stubs/Programas/bin/Debug/Programa.exe "$VENTA/$p.exe"; done
-  cp stubs/Programas/bin/Debug/Programa.exe "$programfiles/notepad.exe"
+  cp stubs/Programas/bin/Debug/Programa.exe "$UTILES/notepad.exe"
+  install -D -m 644 src/Reps/cyrNotaC000.rpt "$programfiles/Sistemas SIERRA/Punto de Venta/Reps/cyrNotaC000.rpt"
 ) 9> /tmp/svrpdv-build.lock
 touch "$programfiles/Business Objects/Common/2.8/bin/Crystal_Runtime2008.txt"
 pkill -f "SqlServer.exe $PUERTO " || true

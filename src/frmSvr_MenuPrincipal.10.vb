@@ -377,7 +377,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 strTxt = Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Bitacora_Cierre.log"
                 proProc = New Process()
                 proProc.StartInfo.FileName = strPF & strDirUti & "\notepad.exe"
-                proProc.StartInfo.Arguments = strTxt
+                proProc.StartInfo.Arguments = """" & strTxt & """"
                 proProc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 proProc.Start()
                 ' WaitForExit blocks the form until Notepad closes, so the second log opens only
@@ -390,7 +390,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 strTxt = Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Bitacora_SvrPdv.log"
                 proProc = New Process()
                 proProc.StartInfo.FileName = strPF & strDirUti & "\notepad.exe"
-                proProc.StartInfo.Arguments = strTxt
+                proProc.StartInfo.Arguments = """" & strTxt & """"
                 proProc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 proProc.Start()
                 proProc.WaitForExit()
@@ -546,6 +546,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End If
             Else
                 intOpc = 0
+                strNombre = ""
             End If
         Catch ex As Exception
             strMsgLog = "ERROR 21 Leer_Opciones - " & ex.Message.ToString
@@ -579,5 +580,12 @@ Partial Public Class frmSvr_MenuPrincipal
     End Sub
 
     Public Sub Verifica_Version()
+        ' The flags set in PdvVersion must number intVersionSft, the updates this program knows.
+        Leer_TablaVersion()
+        Validar_Version()
+        If bolError Then
+            strMsgLog = "ERROR versión de BDPdv " & intVerSvr.ToString & " <> " & intVersionSft.ToString
+            Grabar_ErrLog()
+        End If
     End Sub
 End Class

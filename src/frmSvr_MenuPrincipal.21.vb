@@ -27,7 +27,7 @@ Partial Public Class frmSvr_MenuPrincipal
         cnnBDPdv.Open()
         cnnBDCodBar.ConnectionString = modstrcnnBDPdv
         cnnBDCodBar.Open()
-        For intI = 0 To (davTkt.Count - 1)
+        For intI As Integer = 0 To (davTkt.Count - 1)
             Try
                 strFol = davTkt.Item(intI).Item("aFolTxt").Trim
             Catch exc As Exception

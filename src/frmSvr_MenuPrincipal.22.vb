@@ -394,7 +394,7 @@ Partial Public Class frmSvr_MenuPrincipal
     Private Sub Leer_EmpT()
 
         Try
-            strPdv = "SELECT * FROM PdvEmp WHERE PdvEmp_Cve = " + PreparaStr(strEmp)
+            strPdv = "SELECT * FROM PdvEmp WHERE PdvEmp_Cve = " + PreparaStr(strEmpX)
 
             cmdPdv = New SqlCommand(strPdv, cnnBDPdv)
 

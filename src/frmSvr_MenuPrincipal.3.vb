@@ -61,9 +61,9 @@ Partial Public Class frmSvr_MenuPrincipal
       If Today.Day = 1 And Today.Month = 1 Then
          strAnoX = (Today.Year - 1).ToString
          Verifica_CarpNotas()
-         strPathNotas = Mid(CurDir(), 1, 2) & "\NimboDocs\Pdv\Pdf\Notas\" & (Today.Year - 1).ToString & "\"
+         strPathNotas = Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Pdf\Notas\" & (Today.Year - 1).ToString & "\"
       Else
-         strPathNotas = Mid(CurDir(), 1, 2) & "\NimboDocs\Pdv\Pdf\Notas\" & Today.Year.ToString & "\"
+         strPathNotas = Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Pdf\Notas\" & Today.Year.ToString & "\"
       End If
 
       Asignar_ToolTip()
@@ -436,7 +436,7 @@ Partial Public Class frmSvr_MenuPrincipal
       mLoc = "0"
       mPdf = 0
       strMiPc = Environment.MachineName
-      mPathPdf = Mid(CurDir(), 1, 2) & "\NimboDocs\Pdv\Pdf\"
+      mPathPdf = Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Pdf\"
 
       bolError = ActualizaBDPdv.AutVerPdv(modstrcnnBDPdv)
 
@@ -462,7 +462,7 @@ Partial Public Class frmSvr_MenuPrincipal
       lblStatus.BackColor = Color.WhiteSmoke
       Try
          Dim srCierre As StreamReader = _
-            New StreamReader(Mid(CurDir(), 1, 2) & "\NimboDocs\Pdv\Bitacora_Cierre.log")
+            New StreamReader(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Bitacora_Cierre.log")
          strLinea = srCierre.ReadLine()
          Dim arrLin() As String
          Dim strStatus As String

@@ -257,47 +257,47 @@ Partial Public Class frmSvr_MenuPrincipal
                         mSvrNom = ""
                     End Try
                     Try
-                        mDiaBak = darPdv.GetInt32(68)
+                        mDiaBak = darPrm.GetInt32(68)
                     Catch ex As Exception
                         mDiaBak = 10
                     End Try
                     Try
-                        mdecVtaUltDia = darPdv.GetDecimal(77)
+                        mdecVtaUltDia = darPrm.GetDecimal(77)
                     Catch ex As Exception
                         mdecVtaUltDia = 0
                     End Try
                     Try
-                        mdecVtaUltSem = darPdv.GetDecimal(78)
+                        mdecVtaUltSem = darPrm.GetDecimal(78)
                     Catch ex As Exception
                         mdecVtaUltSem = 0
                     End Try
                     Try
-                        mdecVtaUltMes = darPdv.GetDecimal(79)
+                        mdecVtaUltMes = darPrm.GetDecimal(79)
                     Catch ex As Exception
                         mdecVtaUltMes = 0
                     End Try
                     Try
-                        mdecVtaUltAno = darPdv.GetDecimal(80)
+                        mdecVtaUltAno = darPrm.GetDecimal(80)
                     Catch ex As Exception
                         mdecVtaUltAno = 0
                     End Try
                     Try
-                        mintMaxPer = darPdv.GetInt32(81)
+                        mintMaxPer = darPrm.GetInt32(81)
                     Catch ex As Exception
-                        mSvrNom = ""
+                        mintMaxPer = 0
                     End Try
                     Try
-                        mdecVtaUltAno2 = darPdv.GetDecimal(82)
+                        mdecVtaUltAno2 = darPrm.GetDecimal(82)
                     Catch ex As Exception
                         mdecVtaUltAno2 = 0
                     End Try
                     Try
-                        mdecVtaUltAno3 = darPdv.GetDecimal(83)
+                        mdecVtaUltAno3 = darPrm.GetDecimal(83)
                     Catch ex As Exception
                         mdecVtaUltAno3 = 0
                     End Try
                     Try
-                        mdecVtaUltAno4 = darPdv.GetDecimal(84)
+                        mdecVtaUltAno4 = darPrm.GetDecimal(84)
                     Catch ex As Exception
                         mdecVtaUltAno4 = 0
                     End Try
@@ -432,12 +432,12 @@ Partial Public Class frmSvr_MenuPrincipal
     End Sub
 
     ''' <summary>
-    ''' This deletes .zip files in C:\Cs\&lt;modAno&gt; whose file date is more than mDiaBak days
+    ''' This deletes .zip files in Cs\&lt;modAno&gt; whose file date is more than mDiaBak days
     ''' old. GetFiles throws if that folder does not exist, and the exception is not caught here.
     ''' </summary>
     Private Sub Borrar_BakAnt()
         For Each arhZipGnx As String In My.Computer.FileSystem.GetFiles(
-        "C:\Cs\" + modAno, FileIO.SearchOption.SearchTopLevelOnly, "*.zip")
+        strPathCs + "\" + modAno, FileIO.SearchOption.SearchTopLevelOnly, "*.zip")
             datFec = FileDateTime(arhZipGnx)
             ' DateDiff with DateInterval.Day counts calendar day boundaries rather than full
             ' 24-hour periods: 23:59 on one day to 00:01 the next counts as 1. With mDiaBak = 10,
@@ -461,7 +461,7 @@ Partial Public Class frmSvr_MenuPrincipal
     ''' </summary>
     Private Sub Borrar_SierraBdPdvBak()
         For Each arhBdGnx As String In My.Computer.FileSystem.GetFiles(
-        "C:\SierraBD\Pdv\Bak", FileIO.SearchOption.SearchTopLevelOnly, "*.*")
+        strPathBd & "\Bak", FileIO.SearchOption.SearchTopLevelOnly, "*.*")
             datFec = FileDateTime(arhBdGnx)
             intDias = DateDiff(DateInterval.Day, datFec, Now)
             If intDias > 7 Then

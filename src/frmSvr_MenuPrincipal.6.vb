@@ -311,7 +311,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ' CiePdv.exe gets the license key and SQL server name as its two arguments. Close only
             ' releases this handle and does not stop the started process.
             proExe = New System.Diagnostics.Process()
-            proExe.StartInfo.FileName = strPF & strDirSie & "\Punto De Venta\CiePdv.exe"
+            proExe.StartInfo.FileName = strPF & strDirSie & "\Punto de Venta\CiePdv.exe"
             proExe.StartInfo.Arguments = strClaveLicencia & " " & modSvrSql
             proExe.StartInfo.WindowStyle = ProcessWindowStyle.Hidden
             proExe.Start()
@@ -462,13 +462,13 @@ Partial Public Class frmSvr_MenuPrincipal
         End Try
     End Sub
     ''' <summary>
-    ''' This runs strPdv2 rather than strDatos, on a freshly opened cnnBDPdv2.
+    ''' This runs dapPdv2.UpdateCommand (strPdv2 with its parameters), on a freshly opened cnnBDPdv2.
     ''' </summary>
     Private Sub Actualiza_Sta1()
         Try
             cnnBDPdv2.ConnectionString = modstrcnnBDPdv
             cnnBDPdv2.Open()
-            cmdDatos = New SqlCommand(strPdv2, cnnBDPdv2)
+            cmdDatos = dapPdv2.UpdateCommand
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
             strMsgLog = "ERROR 09 Actualiza_Sta1 - " & ex.Message.ToString
@@ -484,7 +484,7 @@ Partial Public Class frmSvr_MenuPrincipal
     ''' </summary>
     Private Sub Actualiza_Sta()
         Try
-            cmdDatos = New SqlCommand(strPdv, cnnBDPdvCnxPos)
+            cmdDatos = dapPdv.UpdateCommand
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
         Finally

@@ -180,9 +180,8 @@ Partial Public Class frmSvr_MenuPrincipal
         Actualizar_FechaBD()
         intStep = 4
         ' Borrar_InfoBD runs only when the dated copy of the data file exists; without it the
-        ' closing stops after restoring the date. This path uses drive C: fixed, while most others
-        ' use the current drive.
-        strPathBak = "c:\SierraDocs\Pdv\Pdf\BdPdv\BDPdv" & strFechaBk & "_Data.MDF"
+        ' closing stops after restoring the date.
+        strPathBak = strPathSierraDocs & strPathBD2 & "BDPdv" & strFechaBk & "_Data.MDF"
         If File.Exists(strPathBak) Then
             Borrar_InfoBD()
         Else
@@ -285,8 +284,8 @@ Partial Public Class frmSvr_MenuPrincipal
         strBDLdf = strBDPdv & "_Log.LDF"
         '--------------------------------------Respaldo de archivos.
         Try
-            FileCopy(modPathBD & "\Pdv\" & strBDData, "C:\SierraBD\Pdv\Bak\" & strBDPdv & strFechaBk & "_Data.MDF")
-            FileCopy(modPathBD & "\Pdv\" & strBDLdf, "C:\SierraBD\Pdv\Bak\" & strBDPdv & strFechaBk & "_Log.LDF")
+            FileCopy(modPathBD & "\Pdv\" & strBDData, strPathBd & "\Bak\" & strBDPdv & strFechaBk & "_Data.MDF")
+            FileCopy(modPathBD & "\Pdv\" & strBDLdf, strPathBd & "\Bak\" & strBDPdv & strFechaBk & "_Log.LDF")
             bolCierreDia = True
         Catch Err As Exception
             strMsgLog = "ERROR 17 Respaldar_BDPdv - " & Err.Message.ToString
@@ -478,7 +477,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 .BaseDir = strRuta
                 Dim dir As String
                 For Each dir In My.Computer.FileSystem.GetDirectories(strRuta)
-                    strArch = dir
+                    strArch = Mid(CurDir(), 1, 2) & Mid(dir, 3).Replace("/", "\")
                     ' intSta 0 archives BdPdv and Reps, 1 only BdPdv; any other value leaves the
                     ' archive empty.
                     Select Case intSta

@@ -54,7 +54,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ZipForge.BaseDir = strRuta
             For Each strActualDir As String In My.Computer.FileSystem.GetDirectories(strRuta)
 
-                strArch = strActualDir
+                strArch = Mid(CurDir(), 1, 2) & Mid(strActualDir, 3).Replace("/", "\")
                 Select Case strArch
                     Case Mid(CurDir(), 1, 2) + "\SierraDocs\Pdv\Pdf\Notas\" + modAno
                         ZipForge.AddFiles(strArch)
@@ -202,7 +202,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ZipForge.BaseDir = strRuta
             For Each strActualDir As String In My.Computer.FileSystem.GetDirectories(strRuta)
 
-                strArch = strActualDir
+                strArch = Mid(CurDir(), 1, 2) & Mid(strActualDir, 3).Replace("/", "\")
                 Select Case strArch
                     Case Mid(CurDir(), 1, 2) + "\SierraDocs\Pdv\Pdf\BdPdv"
                         Try

@@ -4,7 +4,7 @@ Public Class Arranque
     Public Sub El_arranque_llega_a_la_licencia_y_termina()
         Dim log As String = Raiz & "/SierraDocs/Pdv/Bitacora_SvrPdv.log"
         If IO.File.Exists(log) Then IO.File.Delete(log)
-        Dim exe As String = Environment.GetEnvironmentVariable("programfiles") & "/Punto de Venta/SvrPdv.exe"
+        Dim exe As String = Environment.GetEnvironmentVariable("programfiles") & "/Sistemas SIERRA/Punto de Venta/SvrPdv.exe"
         Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ 000001 " & Servidor) With {.UseShellExecute = False, .WorkingDirectory = CurDir()})
         Assert.True(p.WaitForExit(120000))
         Dim texto As String = IO.File.ReadAllText(log)

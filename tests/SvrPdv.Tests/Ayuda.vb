@@ -89,15 +89,17 @@ Public Module Ayuda
     ''' <summary>
     ''' Answers the program's modal windows while a job runs on this thread: the login gets the user
     ''' and password given and is accepted; any other modal window (a message, a MessageBox) has its
-    ''' text kept in Vistos and is closed (a Yes/No box answers Yes unless respuestaNo).
+    ''' text kept in Vistos and is closed (a Yes/No box answers Yes unless respuestaNo). A window for
+    ''' which atender returns True is left to it (it is asked on every tick while that window is open).
     ''' </summary>
     Public Vistos As New List(Of String)
     Private WithEvents Reloj As Windows.Forms.Timer
     Private mUsuario, mClave As String
     Private mNo As Boolean
+    Private mAtender As Func(Of Windows.Forms.Form, Boolean)
 
-    Public Sub Responder(ByVal usuario As String, ByVal clave As String, Optional ByVal respuestaNo As Boolean = False)
-        mUsuario = usuario : mClave = clave : mNo = respuestaNo
+    Public Sub Responder(ByVal usuario As String, ByVal clave As String, Optional ByVal respuestaNo As Boolean = False, Optional ByVal atender As Func(Of Windows.Forms.Form, Boolean) = Nothing)
+        mUsuario = usuario : mClave = clave : mNo = respuestaNo : mAtender = atender
         Vistos.Clear()
         If Reloj Is Nothing Then Reloj = New Windows.Forms.Timer With {.Interval = 100}
         Reloj.Start()
@@ -111,8 +113,9 @@ Public Module Ayuda
                 a.txtUsuario.Text = mUsuario
                 a.txtPassword.Text = mClave
                 a.btnAceptar.PerformClick()
-            Else
-                Vistos.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Windows.Forms.Control).Select(Function(c) c.Text)))
+            ElseIf mAtender Is Nothing OrElse Not mAtender(f) Then
+                Dim m As PropertyInfo = f.GetType().GetProperty("UIAMessage", BindingFlags.Instance Or BindingFlags.NonPublic) ' Mono's MessageBox paints its text
+                Vistos.Add(f.Text & ": " & If(m Is Nothing, "", m.GetValue(f) & " ") & String.Join(" ", f.Controls.Cast(Of Windows.Forms.Control).Select(Function(c) c.Text)))
                 f.DialogResult = If(mNo, Windows.Forms.DialogResult.No, Windows.Forms.DialogResult.Yes)
                 f.Close()
             End If
