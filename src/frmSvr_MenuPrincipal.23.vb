@@ -48,7 +48,10 @@ Partial Public Class frmSvr_MenuPrincipal
             Catch ex As Exception
             End Try
             'AQUI VOY A GUARDAR EL CODIGO DEL ARTICULO 
-            bmtImagenCB.Save(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\CodBar.jpg", ImageFormat.Jpeg)
+            ' Through a FileStream: Mono's GDI+ takes a file name literally, backslashes and all.
+            Using fsCodBar As New FileStream(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\CodBar.jpg", FileMode.Create)
+                bmtImagenCB.Save(fsCodBar, ImageFormat.Jpeg)
+            End Using
         Catch ex As Exception
         End Try
     End Sub

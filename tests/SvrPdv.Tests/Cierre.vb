@@ -122,7 +122,7 @@ Public Class Cierre
 
         Assert.Equal({0L, 0L, 0L}, {Cuenta("BDPdv", "PdvCta"), Cuenta("BDPdv", "PdvCdx"), Cuenta("BDPdv", "PdvPag")})
         Assert.Equal(Today.AddDays(1), CDate(Escalar("BDPdv", "SELECT PdvPrm_FecVta FROM PdvPrm")))
-        Assert.Equal("", CStr(Escalar("BDPdv", "SELECT MAX(PdvPos_Ip) FROM PdvPos")))
+        Assert.Equal(0L, CLng(Escalar("BDPdv", "SELECT COUNT(*) FROM PdvPos WHERE PdvPos_Ip IS NOT NULL OR PdvPos_Sta <> '0'")))
         Dim log As String = Bitacora("Bitacora_Cierre.log")
         Assert.StartsWith("1", log)
         Assert.Contains("|" & Format(Today, "dd-MMM-yyyy").ToUpper, log)
@@ -158,7 +158,7 @@ Public Class Cierre
             If caso(4).ToString().StartsWith("YA") Then File.WriteAllText(Zip, "")
             Dim cuentas As Long = Cuenta("BDPdv", "PdvCta")
             Dim antes As Integer = Ejecuciones().Length
-            Assert.True(CInt(caso(5)) = Correr("manual"), Salida.ToString())
+            Assert.True(CInt(caso(5)) = Correr("manual"), caso(4) & Environment.GetEnvironmentVariable("DISPLAY") & Environment.GetEnvironmentVariable("XAUTHORITY") & Salida.ToString())
             Assert.Contains(CStr(caso(4)), Bitacora("Bitacora_SvrPdv.log"))
             Assert.Equal(cuentas, Cuenta("BDPdv", "PdvCta"))
             Assert.Equal(CDate(caso(1)), CDate(Escalar("BDPdv", "SELECT PdvPrm_FecVta FROM PdvPrm")))

@@ -26,15 +26,19 @@ Public Class MenuJobs
     End Function
 
     ''' <summary>Runs a handler with the login answered and returns what it wrote to the server log.</summary>
+    Private Shared Marca As Long
+
     Private Shared Function Correr(ByVal f As Object, ByVal handler As String, ByVal cve As String, ByVal clave As String, Optional ByVal no As Boolean = False, Optional ByVal e As EventArgs = Nothing, Optional ByVal atender As Func(Of Windows.Forms.Form, Boolean) = Nothing) As String
         IO.File.Delete(Raiz & "/SierraDocs/Pdv/Bitacora_SvrPdv.log")
+        Marca = CLng(Escalar("BDSeg", "SELECT IFNULL(MAX(SegBitacora_Con), 0) FROM SegBitacora"))
         Responder(cve, clave, no, atender)
         Llamar(f, handler, Nothing, If(e, EventArgs.Empty))
         Return Bitacora("Bitacora_SvrPdv.log")
     End Function
 
+    ''' <summary>Audit rows written since the last Correr whose activity starts so.</summary>
     Private Shared Function Auditado(ByVal actividad As String) As Long
-        Return CLng(Escalar("BDSeg", "SELECT COUNT(*) FROM SegBitacora WHERE SegBitacora_Actividad LIKE @a", "@a", actividad & "%"))
+        Return CLng(Escalar("BDSeg", "SELECT COUNT(*) FROM SegBitacora WHERE SegBitacora_Con > @m AND SegBitacora_Actividad LIKE @a", "@m", Marca, "@a", actividad & "%"))
     End Function
 
     ''' <summary>Waits for a program started by the server to be running under its name.</summary>
@@ -68,7 +72,7 @@ Public Class MenuJobs
         Assert.Equal("000", Libres())
         Assert.Contains(": Concurrencia liberada...", String.Join("|", Vistos))
         Assert.Contains("CONCURRENCIA LIBERADA  -  601 Usuario 601", log)
-        Assert.True(Auditado("Se liberó concurrencia en Servidor Pos") > 0)
+        Assert.Equal(1L, Auditado("Se liberó concurrencia en Servidor Pos"))
     End Sub
 
     <Fact>
@@ -80,6 +84,7 @@ Public Class MenuJobs
         Dim log As String = Correr(f, "LiberarConcurrenciaToolStripMenuItem_Click", "601", "mala")
         Assert.Contains("LIBERAR CONCURRENCIA NO AUTORIZADA  -  601", log)
         Assert.Empty(Vistos)
+        Assert.Equal(0L, Auditado(""))
         Correr(f, "LiberarConcurrenciaToolStripMenuItem_Click", "602", "clave602")
         Assert.Contains("No autorizado...: Opción no autorizada en Seguridad", Vistos.Single())
         Assert.Equal("111127.0.0.1", Libres())
@@ -111,7 +116,7 @@ Public Class MenuJobs
         Assert.Equal(2, corridas.Length)
         Assert.EndsWith(vbTab & "VtaPdv" & vbTab & "000001 " & Servidor, corridas(1))
         Assert.Contains("EXHIBIR VENTAS EN SERVIDOR  -  604 Usuario 604", log)
-        Assert.True(Auditado("Exhibir Ventas en Servidor Pos") > 0)
+        Assert.Equal(1L, Auditado("Exhibir Ventas en Servidor Pos"))
     End Sub
 
     <Fact>
@@ -171,7 +176,7 @@ Public Class MenuJobs
             Assert.Equal(Today.AddDays(-1), CDate(Escalar("BDPdv", "SELECT PdvPrm_FecVta FROM PdvPrm WHERE PdvPrm_Cve = '0001'")))
             Assert.Equal(Format(Today.AddDays(-1), "dd-MMM-yyyy").ToUpper, f.lblFecBd.Text)
             Assert.Contains("MODIFICA FECHA DE VENTA  -  Ant " & Today.ToShortDateString & "   Nueva " & Today.AddDays(-1).ToShortDateString & "  -  607 Usuario 607", Bitacora("Bitacora_SvrPdv.log"))
-            Assert.True(Auditado("Modificó fecha de BD.  Ant " & Today.ToShortDateString) > 0)
+            Assert.Equal(1L, Auditado("Modificó fecha de BD.  Ant " & Today.ToShortDateString))
         Finally
             Ejecutar("BDPdv", "UPDATE PdvPrm SET PdvPrm_FecVta = @f WHERE PdvPrm_Cve = '0001'", "@f", antes)
         End Try
@@ -194,6 +199,6 @@ Public Class MenuJobs
         Assert.False(e.Cancel)
         Assert.True(imp.WaitForExit(15000) And vta.WaitForExit(15000))
         Assert.Contains("CIERRA SERVIDOR POS  -  608 Usuario 608", log)
-        Assert.True(Auditado("CIERRA SERVIDOR POS") > 0)
+        Assert.Equal(1L, Auditado("CIERRA SERVIDOR POS"))
     End Sub
 End Class

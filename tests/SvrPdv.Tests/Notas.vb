@@ -23,7 +23,7 @@ Public Class Notas
     Public Sub El_cierre_escribe_una_nota_por_cuenta_cobrada_sin_repetir_las_hechas()
         Dim vec As String = StrDup(200, "0")
         Mid(vec, 8, 1) = "1" : Mid(vec, 71, 1) = "1"
-        Sql("UPDATE PdvPrm SET PdvPrm_Suc = '007', PdvPrm_Tc = 20 WHERE PdvPrm_Cve = '0001'",
+        Sql("UPDATE PdvPrm SET PdvPrm_Suc = '007', PdvPrm_Tc = 20 WHERE PdvPrm_Cve = '0001'", "UPDATE PdvDat SET PdvDat_NomCom = 'LA FONDA' WHERE PdvDat_Cve = '0001'",
             "DELETE FROM PdvPos", "DELETE FROM PdvCta", "DELETE FROM PdvCdx", "DELETE FROM PdvPag", "DELETE FROM PdvTpo", "DELETE FROM PdvMsg", "DELETE FROM PdvCodBar",
             "DELETE FROM PdvEmp WHERE PdvEmp_Cve = '901'", "DELETE FROM PdvPlu WHERE PdvPlu_Cve = '91101'",
             "INSERT INTO PdvEmp (PdvEmp_Cve, PdvEmp_NomL, PdvEmp_NomC) VALUES ('901', 'JUAN PEREZ', 'JUAN')",
@@ -52,8 +52,11 @@ Public Class Notas
         Llamar(f, "Verifica_CarpetasPdv")
         Llamar(f, "Leer_Mensajes")
         IO.File.WriteAllText(dir & "1003.pdf", "previa")
+        Dim errores As Integer = Bitacora("Bitacora_SvrPdv.log").Length
         Llamar(f, "Exhibe_Tpo")
         Llamar(f, "Verificar_Tickets")
+
+        Assert.Equal("", Bitacora("Bitacora_SvrPdv.log").Substring(errores))
 
         Assert.False(IO.File.Exists(dir & "EntEfe.pdf"))
         Assert.Equal("previa", IO.File.ReadAllText(dir & "1003.pdf"))
@@ -66,6 +69,7 @@ Public Class Notas
         Assert.Matches("\nParameter: Total=126(\.0*)?\n", n1)
         Assert.Contains(vbLf & "Parameter: ImporteEnTexto=(CIENTO VEINTISEIS PESOS 00/100 M.N.)" & vbLf, n1)
         Assert.Contains(vbLf & "Parameter: Folio=Folio  1001" & vbLf, n1)
+        Assert.Contains(vbLf & "Parameter: NombreComercial=LA FONDA" & vbLf, n1)
         Assert.Contains("GRACIAS POR SU VISITA", n1)
         ' Branch 007, folio 1001, 14 Dec 2026 (121426): 1+0+0+3+1+6+1+12+2+18 = 44, check digit 6.
         Assert.Contains(vbLf & "Parameter: CodBar=00710011214266" & vbLf, n1)
