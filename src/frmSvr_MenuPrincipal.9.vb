@@ -261,7 +261,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Ejecutar_Comando()
 
                 Try
-                    Kill("c:\SierraDocs\Pdv\Pdf\BdPdv\" + strFecBak)
+                    Kill(strPathSierraDocs + strPathBD2 + strFecBak)
                 Catch e As Exception
                 End Try
 
