@@ -128,7 +128,10 @@ Public Class Cierre
         Assert.Contains("|" & Format(Today, "dd-MMM-yyyy").ToUpper, log)
         Assert.Contains("TERMINA CIERRE MANUAL", Bitacora("Bitacora_SvrPdv.log"))
         Assert.Contains(vbTab & "CiePdv" & vbTab & "000001 " & Servidor, Ejecuciones().Substring(antes))
-        Assert.True(File.Exists(ZipCs))
+        Assert.True(File.Exists(Raiz & "/SierraBD/Pdv/Bak/BDPdv" & Dia & "_Data.MDF"))
+        Using z As ZipArchive = ZipFile.OpenRead(ZipCs)
+            Assert.Equal({"BDPdv" & Dia & "_Data.MDF", "BDPdv" & Dia & "_Log.LDF"}, z.Entries.Select(Function(e) e.Name).OrderBy(Function(x) x))
+        End Using
 
         ' The day's copy BDPdv<yyyyMMdd>, as the zip keeps it, attached again to read it back.
         Dim copia As String = Raiz & "/SierraBD/Pdv/Cierre7_Data.MDF"
@@ -155,10 +158,10 @@ Public Class Cierre
                                       New Object() {Vector(), Today, True, False, "NO TIENE VENTAS REGISTRADAS", 0},
                                       New Object() {Vector(30), Today, False, True, "CUENTAS ABIERTAS  -  NO AUTORIZADO", 3}}
             Dia_de_venta(CStr(caso(0)), CDate(caso(1)), CBool(caso(2)), CBool(caso(3)))
-            If caso(4).ToString().StartsWith("YA") Then File.WriteAllText(Zip, "")
+            If caso(4).ToString().StartsWith("YA") Then Directory.CreateDirectory(Path.GetDirectoryName(Zip)) : File.WriteAllText(Zip, "")
             Dim cuentas As Long = Cuenta("BDPdv", "PdvCta")
             Dim antes As Integer = Ejecuciones().Length
-            Assert.True(CInt(caso(5)) = Correr("manual"), caso(4) & Environment.GetEnvironmentVariable("DISPLAY") & Environment.GetEnvironmentVariable("XAUTHORITY") & Salida.ToString())
+            Assert.True(CInt(caso(5)) = Correr("manual"), caso(4) & Salida.ToString())
             Assert.Contains(CStr(caso(4)), Bitacora("Bitacora_SvrPdv.log"))
             Assert.Equal(cuentas, Cuenta("BDPdv", "PdvCta"))
             Assert.Equal(CDate(caso(1)), CDate(Escalar("BDPdv", "SELECT PdvPrm_FecVta FROM PdvPrm")))
@@ -166,6 +169,21 @@ Public Class Cierre
             Assert.Equal(If(CInt(caso(5)) = 0, "0", ""), Left(Bitacora("Bitacora_Cierre.log"), 1))
             Assert.Equal(caso(4).ToString().StartsWith("YA"), File.Exists(Zip))
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Sin_la_copia_del_dia_el_cierre_se_interrumpe_sin_purgar_BDPdv()
+        Dia_de_venta(Vector(), Today)
+        Dim estorbo As String = Raiz & "/SierraDocs/Pdv/Pdf/BdPdv/BDPdv" & Dia & "_Data.MDF"
+        File.Delete(estorbo) : Directory.CreateDirectory(estorbo)
+        Try
+            Assert.True(0 = Correr("manual"), Salida.ToString())
+        Finally
+            Directory.Delete(estorbo)
+        End Try
+        Assert.Contains("CIERRE INTERRUMPIDO - 2", Bitacora("Bitacora_SvrPdv.log"))
+        Assert.Matches("^0.*  2\|", Bitacora("Bitacora_Cierre.log"))
+        Assert.Equal({3L, 6L, 3L}, {Cuenta("BDPdv", "PdvCta"), Cuenta("BDPdv", "PdvCdx"), Cuenta("BDPdv", "PdvPag")})
     End Sub
 
     <Fact>
