@@ -13,13 +13,14 @@ Public Class Cierre
     Private Shared ReadOnly Pf As String = Environment.GetEnvironmentVariable("programfiles")
     Private Shared ReadOnly Zip As String = Raiz & "/SierraBDBak/Pdv/" & Today.Year & "/BK" & Dia & ".zip"
     Private Shared ReadOnly ZipCs As String = Raiz & "/Cs/" & Today.Year & "/BK" & Dia & ".zip"
+    Private Shared ReadOnly Espejo As String = Raiz & "/Espejo/BakPdv/" & Today.Year & "/"
     Private Shared Salida As New Text.StringBuilder
 
     ''' <summary>The child's work: a(0) "manual" (menu, login, Yes) or "auto" (Timer2 at the close time).</summary>
     Public Shared Sub Hijo(ByVal a As String())
         Dim f As frmSvr_MenuPrincipal = Menu()
         Asignar(f, "strPF", Pf)
-        Asignar(f, "intSleep", 200)
+        Asignar(f, "intSleep", 200) ' the close's pauses for the server, shortened
         modClaveUsuarioAcceso = "9999" : modNombreUsuarioAcceso = "Servidor POS" : modNombreEmpresa = "Fonda Prueba"
         Llamar(f, "Verifica_CarpetasPdv")
         Asignar(f, "datFecCie", CDate(CDate(Campo(f, "datFecCie")).ToShortDateString & " " & CStr(Campo(f, "strHora"))))
@@ -55,7 +56,7 @@ Public Class Cierre
         AddHandler p.OutputDataReceived, leer
         AddHandler p.ErrorDataReceived, leer
         p.BeginOutputReadLine() : p.BeginErrorReadLine()
-        If antesDe <> Nothing Then Assert.False(p.WaitForExit(CInt((antesDe - Now).TotalMilliseconds) - 1000), "cerró antes de la hora")
+        If antesDe <> Nothing Then Assert.False(p.WaitForExit(Math.Max(0, CInt((antesDe - Now).TotalMilliseconds) - 1000)), "cerró antes de la hora")
         If Not p.WaitForExit(180000) Then p.Kill()
         For i As Integer = 1 To 20
             Dim nuevos = Process.GetProcessesByName("CiePdv").Where(Function(x) Not cies.Contains(x.Id)).ToList()
@@ -80,8 +81,8 @@ Public Class Cierre
     ''' three paid accounts (with lines and payments) unless sinVentas, one more left open if abierta.
     ''' </summary>
     Private Shared Sub Dia_de_venta(ByVal vector As String, ByVal fecVta As Date, Optional ByVal sinVentas As Boolean = False, Optional ByVal abierta As Boolean = False, Optional ByVal horCie As String = "23:00")
-        Ejecutar("BDPdv", "UPDATE PdvPrm SET PdvPrm_VecPdv = @v, PdvPrm_FecVta = @f, PdvPrm_FecCie = @c, PdvPrm_HorCie = @h, PdvPrm_SvrSmtp = '127.0.0.1', PdvPrm_PtoSmtp = '1', PdvPrm_SegSmtp = '1', PdvPrm_SvrBak = ''",
-                 "@v", vector, "@f", Format(fecVta, "yyyyMMdd"), "@c", Dia, "@h", horCie)
+        Ejecutar("BDPdv", "UPDATE PdvPrm SET PdvPrm_VecPdv = @v, PdvPrm_FecVta = @f, PdvPrm_FecCie = @c, PdvPrm_HorCie = @h, PdvPrm_SvrSmtp = '127.0.0.1', PdvPrm_PtoSmtp = '1', PdvPrm_SegSmtp = '1', PdvPrm_SvrBak = @b",
+                 "@b", Raiz & "/Espejo", "@v", vector, "@f", Format(fecVta, "yyyyMMdd"), "@c", Dia, "@h", horCie)
         For Each t As String In {"PdvCta", "PdvCdx", "PdvPag", "PdvPos", "PdvEmp"}
             Ejecutar("BDPdv", "DELETE FROM " & t)
         Next
@@ -103,7 +104,7 @@ Public Class Cierre
         Ejecutar("BDSeg", "DELETE FROM SegOpciones WHERE SegOpciones_ClaveUsuarioSistema = 'CIE45'")
         Ejecutar("BDSeg", "INSERT INTO SegUsuarios VALUES ('CIE', 'Cajero Cierre', @p)", "@p", New EncDecMD5().EncryptPassword("cie1"))
         Ejecutar("BDSeg", "INSERT INTO SegOpciones VALUES ('CIE45', 'Cajero Cierre', @v)", "@v", StrDup(100, "1"))
-        For Each z As String In {Zip, ZipCs, Raiz & "/SierraDocs/Pdv/Bitacora_Cierre.log", Raiz & "/SierraDocs/Pdv/Bitacora_SvrPdv.log"}
+        For Each z As String In {Zip, ZipCs, Espejo & "BK" & Dia & ".zip", Espejo & "Notas_" & Today.Year & ".zip", Raiz & "/SierraDocs/Pdv/Bitacora_Cierre.log", Raiz & "/SierraDocs/Pdv/Bitacora_SvrPdv.log"}
             File.Delete(z)
         Next
     End Sub
@@ -129,6 +130,7 @@ Public Class Cierre
         Assert.Contains("TERMINA CIERRE MANUAL", Bitacora("Bitacora_SvrPdv.log"))
         Assert.Contains(vbTab & "CiePdv" & vbTab & "000001 " & Servidor, Ejecuciones().Substring(antes))
         Assert.True(File.Exists(Raiz & "/SierraBD/Pdv/Bak/BDPdv" & Dia & "_Data.MDF"))
+        Assert.True(File.Exists(Espejo & "BK" & Dia & ".zip") AndAlso File.Exists(Espejo & "Notas_" & Today.Year & ".zip"))
         Using z As ZipArchive = ZipFile.OpenRead(ZipCs)
             Assert.Equal({"BDPdv" & Dia & "_Data.MDF", "BDPdv" & Dia & "_Log.LDF"}, z.Entries.Select(Function(e) e.Name).OrderBy(Function(x) x))
         End Using
@@ -179,7 +181,7 @@ Public Class Cierre
         Try
             Assert.True(0 = Correr("manual"), Salida.ToString())
         Finally
-            Directory.Delete(estorbo)
+            Directory.Delete(estorbo, True)
         End Try
         Assert.Contains("CIERRE INTERRUMPIDO - 2", Bitacora("Bitacora_SvrPdv.log"))
         Assert.Matches("^0.*  2\|", Bitacora("Bitacora_Cierre.log"))
@@ -188,7 +190,7 @@ Public Class Cierre
 
     <Fact>
     Public Sub El_cierre_automatico_empieza_solo_a_la_hora_de_cierre()
-        Dim hora As Date = Now.AddSeconds(8)
+        Dim hora As Date = Now.AddSeconds(10)
         Dia_de_venta(Vector(5), Today, sinVentas:=True, horCie:=Format(hora, "HH:mm:ss"))
         Dim antes As Integer = Ejecuciones().Length
         Assert.True(0 = Correr("auto", hora), Salida.ToString())

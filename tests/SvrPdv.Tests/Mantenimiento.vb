@@ -11,15 +11,16 @@ Public Class Mantenimiento
     End Function
 
     ''' <summary>
-    ''' Runs this same test in a child runner whose clock (libfaketime) starts at 4 January 2027, in the
-    ''' first week of the year, and asserts that it passed there.
+    ''' Runs this same test in a child runner whose clock (libfaketime) starts at the date given, and
+    ''' asserts that it passed there.
     ''' </summary>
-    Private Shared Sub EnPrimeraSemana(ByVal metodo As String)
+    Private Shared Sub EnFecha(ByVal metodo As String, ByVal fecha As String)
         Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -noshadow -parallel none -method SvrPdv.Tests.Mantenimiento.{2}",
             Environment.GetCommandLineArgs()(0), GetType(Mantenimiento).Assembly.Location, metodo)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = CurDir()}
-        psi.EnvironmentVariables("LD_PRELOAD") = "/usr/lib/x86_64-linux-gnu/faketime/libfaketime.so.1"
-        psi.EnvironmentVariables("FAKETIME") = "@2027-01-04 10:00:00"
-        psi.EnvironmentVariables("DONT_FAKE_MONOTONIC") = "1"
+        Dim lib As String = "/usr/lib/x86_64-linux-gnu/faketime/libfaketime.so.1"
+        Assert.True(IO.File.Exists(lib), "needs Debian's libfaketime")
+        psi.EnvironmentVariables("LD_PRELOAD") = lib
+        psi.EnvironmentVariables("FAKETIME") = "@" & fecha & " 10:00:00"
         Dim p As Process = Process.Start(psi)
         Dim salida As String = p.StandardOutput.ReadToEnd()
         p.WaitForExit()
@@ -57,7 +58,7 @@ Public Class Mantenimiento
     <Fact>
     Public Sub El_arranque_de_la_primera_semana_recorre_los_totales_del_ano_anterior_una_vez()
         If Environment.GetEnvironmentVariable("FAKETIME") Is Nothing Then
-            EnPrimeraSemana("El_arranque_de_la_primera_semana_recorre_los_totales_del_ano_anterior_una_vez")
+            EnFecha("El_arranque_de_la_primera_semana_recorre_los_totales_del_ano_anterior_una_vez", "2027-01-04")
             Return
         End If
         Dim bd As String = "BDAnv_123456_2026", anv As String = Raiz & "/SierraBD/Anv/"
@@ -66,16 +67,16 @@ Public Class Mantenimiento
         Catch ex As SqlException
         End Try
         IO.Directory.CreateDirectory(anv)
-        For Each a As String In {anv & bd, Raiz & "/SierraBD/Pdv/" & bd}
-            IO.File.Delete(a & "_Data.mdf") : IO.File.Delete(a & "_Log.ldf")
+        For Each a As String In IO.Directory.GetFiles(anv, bd & "_*").Concat(IO.Directory.GetFiles(Raiz & "/SierraBD/Pdv", bd & "_*"))
+            IO.File.Delete(a)
         Next
         Dim v() As Integer = {11, 16, 90, 100, 12, 24, 180, 200, 12, 30, 225, 250, 12, 31, 270, 300}
         For i As Integer = 0 To 12 Step 4
             Ejecutar(bd, "INSERT INTO AnvVtaTot VALUES (@f, @i, @b)", "@f", New Date(2026, v(i), v(i + 1)), "@i", CDec(v(i + 2)), "@b", CDec(v(i + 3)))
         Next
         Ejecutar("master", "EXEC sp_detach_db @n", "@n", bd)
-        For Each x As String In {"_Data.mdf", "_Log.ldf"}
-            IO.File.Move(Raiz & "/SierraBD/Pdv/" & bd & x, anv & bd & x)
+        For Each a As String In IO.Directory.GetFiles(Raiz & "/SierraBD/Pdv", bd & "_*")
+            IO.File.Move(a, anv & bd & If(a.ToLower().EndsWith(".mdf"), "_Data.mdf", "_Log.ldf"))
         Next
         Dim vec As String = Escalar("BDPdv", "SELECT PdvPrm_VecPdv FROM PdvPrm")
         Mid(vec, 60, 1) = "0"
@@ -94,6 +95,20 @@ Public Class Mantenimiento
         Assert.Equal({300D, 550D, 750D, 850D, 100D, 90D, 80D}, {mdecVtaUltDia, mdecVtaUltSem, mdecVtaUltMes, mdecVtaUltAno, mdecVtaUltAno2, mdecVtaUltAno3, mdecVtaUltAno4})
         Llamar(g, "Actualizar_Estadistica")
         Assert.Equal(r.ItemArray, Tabla("BDPdv", sel).Rows(0).ItemArray)
+    End Sub
+
+    <Fact>
+    Public Sub Del_8_al_15_de_enero_el_arranque_deja_listo_el_recorrido_del_ano_siguiente()
+        If Environment.GetEnvironmentVariable("FAKETIME") Is Nothing Then
+            EnFecha("Del_8_al_15_de_enero_el_arranque_deja_listo_el_recorrido_del_ano_siguiente", "2027-01-12")
+            Return
+        End If
+        Dim vec As String = Escalar("BDPdv", "SELECT PdvPrm_VecPdv FROM PdvPrm")
+        Mid(vec, 60, 1) = "1"
+        Ejecutar("BDPdv", "UPDATE PdvPrm SET PdvPrm_VecPdv = @v, PdvPrm_VtaUltAno = 100, PdvPrm_VtaUltAno2 = 90 WHERE PdvPrm_Cve = '0001'", "@v", vec)
+        Llamar(Menu(), "Actualizar_Estadistica")
+        Mid(vec, 60, 1) = "0"
+        Assert.Equal({vec, 100D, 90D}, Tabla("BDPdv", "SELECT PdvPrm_VecPdv, PdvPrm_VtaUltAno, PdvPrm_VtaUltAno2 FROM PdvPrm").Rows(0).ItemArray)
     End Sub
 
     <Fact>
