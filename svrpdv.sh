@@ -13,7 +13,7 @@ mkdir -p "$RAIZ/Pos" "$RAIZ/SierraBD/Pdv" "$RAIZ/SierraDocs/Pdv" "$RAIZ/Pruebas"
 (
   flock 9
   for p in tests/SvrPdv.Tests/SvrPdv.Tests.vbproj stubs/SqlServer/SqlServer.vbproj stubs/Programas/Programas.vbproj; do
-    dotnet build "$p" -nologo -v q | grep -E "error|rror\(s\)" | sort -u
+    LANG=C dotnet build "$p" -nologo -v q > /tmp/svrpdv-build.log || { grep -E " error " /tmp/svrpdv-build.log | sort -u; exit 1; }
   done
   cp -r src/bin/Debug/. "$VENTA/"
   cp -r tests/SvrPdv.Tests/bin/Debug/. "$RAIZ/Pruebas/"

@@ -552,9 +552,6 @@ Partial Public Class frmSvr_MenuPrincipal
         cnnBDSum.Close()
         cnnBDSum.Dispose()
 
-        If mDecIva > 0 Then
-            modRep = 40
-        End If
         mCorteEmp = ""
         If mEmpleado <> "" Then
             ' Mid is 1-based. When position 128 of mVecPdv is "1", courtesies (mdec94) are left

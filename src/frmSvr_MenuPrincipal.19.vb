@@ -382,7 +382,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 If strVector = "" Then
                     strVector = strNumEmp
                 Else
-                    If Not strVecRep = StrDup(100, "0") Then
+                    If Not strVecRep = StrDup(55, "0") Then
                         strVector = strVector & "," & strNumEmp
                     End If
                 End If
@@ -391,7 +391,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 bolInter = False
                 modNombreEmpresa = modNombreEmpresa.Trim
                 'Enviar email
-                If Not strVecRep = StrDup(100, "0") Then
+                If Not strVecRep = StrDup(55, "0") Then
                     Enviar_Email()
                     mMsgEmi = mMsgEmi.Trim
                     If Not bolInter Then

@@ -17,9 +17,9 @@ Public Class Mantenimiento
     Private Shared Sub EnFecha(ByVal metodo As String, ByVal fecha As String)
         Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" -noshadow -parallel none -method SvrPdv.Tests.Mantenimiento.{2}",
             Environment.GetCommandLineArgs()(0), GetType(Mantenimiento).Assembly.Location, metodo)) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = CurDir()}
-        Dim lib As String = "/usr/lib/x86_64-linux-gnu/faketime/libfaketime.so.1"
-        Assert.True(IO.File.Exists(lib), "needs Debian's libfaketime")
-        psi.EnvironmentVariables("LD_PRELOAD") = lib
+        Dim libreria As String = "/usr/lib/x86_64-linux-gnu/faketime/libfaketime.so.1"
+        Assert.True(IO.File.Exists(libreria), "needs Debian's libfaketime")
+        psi.EnvironmentVariables("LD_PRELOAD") = libreria
         psi.EnvironmentVariables("FAKETIME") = "@" & fecha & " 10:00:00"
         Dim p As Process = Process.Start(psi)
         Dim salida As String = p.StandardOutput.ReadToEnd()
