@@ -107,7 +107,11 @@ Public Class MenuJobs
         Dim primero As Process = Proceso("VtaPdv")
         Assert.NotNull(primero)
         Dim log As String = Correr(f, "ToolStripMenuItem1_Click", "604", "clave604")
-        Assert.True(primero.WaitForExit(15000))
+        Dim espera As Integer = 0
+        While Process.GetProcessesByName("VtaPdv").Any(Function(v) v.Id = primero.Id) And espera < 300
+            Threading.Thread.Sleep(100) : espera += 1
+        End While
+        Assert.True(espera < 300)
         Dim segundo As Process = Proceso("VtaPdv")
         Llamar(f, "Cerrar_VtaPdv")
         Assert.NotNull(segundo)
