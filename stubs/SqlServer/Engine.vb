@@ -373,18 +373,12 @@ Module Engine
         s = Regex.Replace(s, "\{\s*fn\s+(\w+\s*\([^{}]*\))\s*\}", "$1", RO)
         s = Regex.Replace(s, "(?<![\w.\]])(master\s*\.\s*)?(dbo|\[dbo\])\s*\.(?!\s*\.)|\bmaster\s*\.\s*\.", "", RO)
         s = Regex.Replace(s, "\bTOP\s*\(\s*100\s*\)\s*PERCENT\b|\bTOP\s+100\s+PERCENT\b", "", RO)
-        Dim lim = Regex.Match(s, "^\s*SELECT\s+(?:DISTINCT\s+)?(TOP\s*\(?\s*(\d+)\s*\)?)", RO)
-        If lim.Success Then s = s.Remove(lim.Groups(1).Index, lim.Groups(1).Length) & " LIMIT " & lim.Groups(2).Value
-        s = Regex.Replace(s, "\bISNULL\s*\(", "IFNULL(", RO)
-        s = Regex.Replace(s, "\bLEFT\s*\(", "LEFT_(", RO)
-        s = Regex.Replace(s, "\bRIGHT\s*\(", "RIGHT_(", RO)
-        s = Regex.Replace(s, "\bWITH\s*\(\s*NOLOCK\s*\)", "", RO)
         s = Regex.Replace(s, "^(\s*DELETE\s+)(?!FROM\b)", "$1FROM ", RO)
         s = Regex.Replace(s, "(\x02\s*)\+|\+(\s*\x01)", "$1||$2")
         s = Regex.Replace(s, "INFORMATION_SCHEMA\s*\.\s*COLUMNS", "(SELECT 'db' TABLE_CATALOG, 'dbo' TABLE_SCHEMA, m.name TABLE_NAME, p.name COLUMN_NAME, p.cid + 1 ORDINAL_POSITION, p.dflt_value COLUMN_DEFAULT, CASE p.""notnull"" WHEN 0 THEN 'YES' ELSE 'NO' END IS_NULLABLE, lower(p.type) DATA_TYPE, NULL CHARACTER_MAXIMUM_LENGTH, NULL CHARACTER_OCTET_LENGTH, NULL NUMERIC_PRECISION, NULL NUMERIC_PRECISION_RADIX, NULL NUMERIC_SCALE, NULL DATETIME_PRECISION, NULL CHARACTER_SET_CATALOG, NULL CHARACTER_SET_SCHEMA, NULL CHARACTER_SET_NAME, NULL COLLATION_CATALOG FROM sqlite_master m JOIN pragma_table_info(m.name) p WHERE m.type = 'table' AND m.name NOT LIKE 'sqlite%')", RO)
         s = Regex.Replace(s, "INFORMATION_SCHEMA\s*\.\s*TABLES", "(SELECT 'db' TABLE_CATALOG, 'dbo' TABLE_SCHEMA, name TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END TABLE_TYPE FROM sqlite_master WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite%')", RO)
         s = CreateTable(s)
-        s = Regex.Replace(s, "(\b(?:MONTH|YEAR|DAY)\s*\([^()]*\)\s*(?:=|<>|!=|<=|>=|<|>)\s*)\x01(\d+)\x02", Function(m) m.Groups(1).Value & If(Regex.IsMatch(lits(CInt(m.Groups(2).Value)), "^'\d+'$"), lits(CInt(m.Groups(2).Value)).Trim("'"c), m.Value.Substring(m.Groups(1).Length)), RO)
+        s = Regex.Replace(s, "(\bMONTH\s*\([^()]*\)\s*(?:=|<>|!=|<=|>=|<|>)\s*)\x01(\d+)\x02", Function(m) m.Groups(1).Value & If(Regex.IsMatch(lits(CInt(m.Groups(2).Value)), "^'\d+'$"), lits(CInt(m.Groups(2).Value)).Trim("'"c), m.Value.Substring(m.Groups(1).Length)), RO)
         Return Regex.Replace(s, "\x01(\d+)\x02", Function(m)
                                                      Dim l = lits(CInt(m.Groups(1).Value))
                                                      Dim v = l.Substring(1, l.Length - 2)
@@ -516,22 +510,6 @@ Class FMonth
         Return If(d Is Nothing, DBNull.Value, CObj(CDate(d).Month))
     End Function
 End Class
-<SqliteFunction(Name:="YEAR", Arguments:=1, FuncType:=FunctionType.Scalar)>
-Class FYear
-    Inherits SqliteFunction
-    Public Overrides Function Invoke(a As Object()) As Object
-        Dim d = Engine.ParseDate(a(0))
-        Return If(d Is Nothing, DBNull.Value, CObj(CDate(d).Year))
-    End Function
-End Class
-<SqliteFunction(Name:="DAY", Arguments:=1, FuncType:=FunctionType.Scalar)>
-Class FDay
-    Inherits SqliteFunction
-    Public Overrides Function Invoke(a As Object()) As Object
-        Dim d = Engine.ParseDate(a(0))
-        Return If(d Is Nothing, DBNull.Value, CObj(CDate(d).Day))
-    End Function
-End Class
 ' WEEK(date, datefirst): SQL Server's week of the year, week 1 holding January 1.
 <SqliteFunction(Name:="WEEK", Arguments:=2, FuncType:=FunctionType.Scalar)>
 Class FWeek
@@ -549,27 +527,6 @@ Class FGetDate
     Inherits SqliteFunction
     Public Overrides Function Invoke(a As Object()) As Object
         Return Engine.FmtDate(DateTime.Now)
-    End Function
-End Class
-<SqliteFunction(Name:="LEN", Arguments:=1, FuncType:=FunctionType.Scalar)>
-Class FLen
-    Inherits SqliteFunction
-    Public Overrides Function Invoke(a As Object()) As Object
-        Return If(IsDBNull(a(0)), DBNull.Value, CObj(Convert.ToString(a(0)).TrimEnd(" "c).Length))
-    End Function
-End Class
-<SqliteFunction(Name:="LEFT_", Arguments:=2, FuncType:=FunctionType.Scalar)>
-Class FLeft
-    Inherits SqliteFunction
-    Public Overrides Function Invoke(a As Object()) As Object
-        Return If(IsDBNull(a(0)), DBNull.Value, CObj(Strings.Left(Convert.ToString(a(0)), CInt(a(1)))))
-    End Function
-End Class
-<SqliteFunction(Name:="RIGHT_", Arguments:=2, FuncType:=FunctionType.Scalar)>
-Class FRight
-    Inherits SqliteFunction
-    Public Overrides Function Invoke(a As Object()) As Object
-        Return If(IsDBNull(a(0)), DBNull.Value, CObj(Strings.Right(Convert.ToString(a(0)), CInt(a(1)))))
     End Function
 End Class
 <SqliteFunction(Name:="CI", FuncType:=FunctionType.Collation)>
