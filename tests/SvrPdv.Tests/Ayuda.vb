@@ -15,24 +15,21 @@ Public Module Ayuda
 
     ''' <summary>Runs SQL on a database; parameters go as name, value pairs.</summary>
     Public Function Ejecutar(ByVal bd As String, ByVal sql As String, ByVal ParamArray valores() As Object) As Integer
-        Using c As New SqlConnection(Cnn(bd))
-            c.Open()
-            Dim cmd As New SqlCommand(sql, c)
-            For i As Integer = 0 To valores.Length - 2 Step 2
-                cmd.Parameters.AddWithValue(CStr(valores(i)), valores(i + 1))
-            Next
-            Return cmd.ExecuteNonQuery()
-        End Using
+        Return CInt(EnComando(bd, sql, valores, Function(cmd) cmd.ExecuteNonQuery()))
     End Function
 
     Public Function Escalar(ByVal bd As String, ByVal sql As String, ByVal ParamArray valores() As Object) As Object
+        Return EnComando(bd, sql, valores, Function(cmd) cmd.ExecuteScalar())
+    End Function
+
+    Private Function EnComando(ByVal bd As String, ByVal sql As String, ByVal valores() As Object, ByVal accion As Func(Of SqlCommand, Object)) As Object
         Using c As New SqlConnection(Cnn(bd))
             c.Open()
             Dim cmd As New SqlCommand(sql, c)
             For i As Integer = 0 To valores.Length - 2 Step 2
                 cmd.Parameters.AddWithValue(CStr(valores(i)), valores(i + 1))
             Next
-            Return cmd.ExecuteScalar()
+            Return accion(cmd)
         End Using
     End Function
 
