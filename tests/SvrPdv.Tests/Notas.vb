@@ -10,7 +10,7 @@ Public Class Notas
 
     Private Shared Sub Cuenta(ByVal con As Integer, ByVal fol As String, ByVal sb As Decimal, ByVal iva As Decimal, ByVal pro As Decimal)
         Ejecutar("BDPdv", "INSERT INTO PdvCta (PdvCta_Con, PdvCta_Fec, PdvCta_Pos, PdvCta_Cta, PdvCta_Per, PdvCta_Abr, PdvCta_Caj, PdvCta_Hrc, PdvCta_Sub, PdvCta_Iva, PdvCta_Pro, PdvCta_StaAbi, PdvCta_FolTxt, PdvCta_Tip) " &
-                  "VALUES (@c, @f, '01', @c, 2, '901', '901', '14:30', @s, @i, @p, '1', @fol, 1)", "@c", con, "@f", New Date(2026, 12, 14, 14, 0, 0), "@s", sb, "@i", iva, "@p", pro, "@fol", fol)
+                  "VALUES (@c, @f, '01', @c, 2, '901', '902', '14:30', @s, @i, @p, '1', @fol, 1)", "@c", con, "@f", New Date(2026, 12, 14, 14, 0, 0), "@s", sb, "@i", iva, "@p", pro, "@fol", fol)
         Ejecutar("BDPdv", "INSERT INTO PdvPag (PdvPag_Ptr, PdvPag_Pos, PdvPag_Plu, PdvPag_Imp) VALUES (@c, '01', '91101', @t)", "@c", con, "@t", sb + iva + pro)
     End Sub
 
@@ -25,8 +25,9 @@ Public Class Notas
         Mid(vec, 8, 1) = "1" : Mid(vec, 71, 1) = "1"
         Sql("UPDATE PdvPrm SET PdvPrm_Suc = '007', PdvPrm_Tc = 20 WHERE PdvPrm_Cve = '0001'", "UPDATE PdvDat SET PdvDat_NomCom = 'LA FONDA' WHERE PdvDat_Cve = '0001'",
             "DELETE FROM PdvPos", "DELETE FROM PdvCta", "DELETE FROM PdvCdx", "DELETE FROM PdvPag", "DELETE FROM PdvTpo", "DELETE FROM PdvMsg", "DELETE FROM PdvCodBar",
-            "DELETE FROM PdvEmp WHERE PdvEmp_Cve = '901'", "DELETE FROM PdvPlu WHERE PdvPlu_Cve = '91101'",
+            "DELETE FROM PdvEmp WHERE PdvEmp_Cve IN ('901', '902')", "DELETE FROM PdvPlu WHERE PdvPlu_Cve = '91101'",
             "INSERT INTO PdvEmp (PdvEmp_Cve, PdvEmp_NomL, PdvEmp_NomC) VALUES ('901', 'JUAN PEREZ', 'JUAN')",
+            "INSERT INTO PdvEmp (PdvEmp_Cve, PdvEmp_NomL, PdvEmp_NomC) VALUES ('902', 'ANA LOPEZ', 'ANA')",
             "INSERT INTO PdvPlu (PdvPlu_Cve, PdvPlu_NomL, PdvPlu_NomC) VALUES ('91101', 'EFECTIVO', 'EFE')",
             "INSERT INTO PdvTpo (PdvTpo_Cve, PdvTpo_Des) VALUES (1, 'Comedor')",
             "INSERT INTO PdvMsg (PdvMsg_Pos, PdvMsg_Lin, PdvMsg_Des) VALUES ('00', 1, 'GRACIAS POR SU VISITA')")
@@ -71,6 +72,8 @@ Public Class Notas
         Assert.Contains(vbLf & "Parameter: Folio=Folio  1001" & vbLf, n1)
         Assert.Contains(vbLf & "Parameter: NombreComercial=LA FONDA" & vbLf, n1)
         Assert.Contains("GRACIAS POR SU VISITA", n1)
+        ' Opened by waiter 901 and cashed by cashier 902: the note names the waiter.
+        Assert.Contains(vbLf & "Parameter: Mesero=901" & vbLf & "Parameter: NombreM=JUAN" & vbLf, n1)
         ' Branch 007, folio 1001, 14 Dec 2026 (121426): 1+0+0+3+1+6+1+12+2+18 = 44, check digit 6.
         Assert.Contains(vbLf & "Parameter: CodBar=00710011214266" & vbLf, n1)
         Assert.Matches("\nSubreport: CodBar\n[^\n]*\nRow: 1\tSystem.Byte\[\]\n", n1)
