@@ -839,6 +839,7 @@ Public Class claseGenerarReportes
                 davCdx = dasCdx.Tables("tabCdx").DefaultView
             End If
         Catch ex As Exception
+            davCdx = New DataView
         Finally
             ' The filled table and its DefaultView are still read after these Dispose calls. The
             ' connection is closed here because the helpers open their own.
@@ -1666,16 +1667,15 @@ Public Class claseGenerarReportes
                 End Try
                 Try
                     strVecEmp = dr1.Item("aVec")
-                    ' Characters 11 to 44 of aVec hold one flag per report number, so aVec
-                    ' position 20 is the flag for report 10. The 34 characters cover report
-                    ' numbers 1 to 34 only; in Enviar_Email, Mid past the end returns "" for
-                    ' intRep 35.
-                    strVecRep = Mid(strVecEmp, 11, 34)
+                    ' Characters 11 to 45 of aVec hold one flag per report number, so aVec
+                    ' position 20 is the flag for report 10. The 35 characters cover report
+                    ' numbers 1 to 35, the reports Enviar_Email attaches.
+                    strVecRep = Mid(strVecEmp, 11, 35)
                 Catch ex As Exception
                     ' With no usable aVec the employee gets 200 zeros, so every report flag is off
                     ' and the mail still goes out with no attachments.
                     strVecEmp = StrDup(200, "0")
-                    strVecRep = Mid(strVecEmp, 11, 34)
+                    strVecRep = Mid(strVecEmp, 11, 35)
                 End Try
                 Try
                     strEmail1 = dr1.Item("aEmail").trim
@@ -1756,11 +1756,13 @@ Public Class claseGenerarReportes
                         If Mid(strVecRep, intRep, 1) = "1" Then
                             Asignar_Reporte()
                             strPath1 = mPathPdf & "Reps\" & strRepPos & ".pdf"
-                            ' The file must already exist under mPathPdf\Reps\. A missing file
-                            ' throws here and is caught by the outer Try, so nothing is sent for
-                            ' this employee, and the caller shows its internet-problem message.
-                            Adjuntar = New System.Net.Mail.Attachment(strPath1)
-                            .Attachments.Add(Adjuntar)
+                            ' The file must already exist under mPathPdf\Reps\. A missing file,
+                            ' or a report with no name, throws here and only that report is skipped.
+                            Try
+                                Adjuntar = New System.Net.Mail.Attachment(strPath1)
+                                .Attachments.Add(Adjuntar)
+                            Catch ex As Exception
+                            End Try
                         End If
                     Next
                 End With
@@ -1772,6 +1774,9 @@ Public Class claseGenerarReportes
                     correoSMTP.Attachments.Dispose()
                 Catch ex As Exception
 
+                Finally
+                    correoSMTP.Dispose()
+                    servidSMTP.Dispose()
                 End Try
             Catch ex As Exception
             End Try
@@ -1816,7 +1821,7 @@ Public Class claseGenerarReportes
             Case 14
                 strRepPos = "14_AuditoriaDeCuentas"
             Case 15
-                strRepPos = "15_AuditoriaDeCajero"
+                strRepPos = ""
             Case 16
                 strRepPos = "16_CortesiasDescuentos"
             Case 17
@@ -1842,7 +1847,7 @@ Public Class claseGenerarReportes
             Case 27
                 strRepPos = "27_VentasTotales"
             Case 28
-                strRepPos = "28_AuditoriaDePagos"
+                strRepPos = ""
             Case 29
                 strRepPos = "29_ImpresionDeCuentas"
             Case 30

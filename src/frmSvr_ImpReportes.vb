@@ -112,8 +112,8 @@ Public Class frmSvr_ImpReportes
     Private Sub frmCnt_ImpReportes_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Try
             ' Cases with no statements have no form-level report object to release. Cases 8 and 12
-            ' build their reports as locals inside ExhibeReporte, so nothing here closes those
-            ' objects either.
+            ' build their reports as locals inside ExhibeReporte and release the one the viewer
+            ' holds.
             Select Case modRep
                 Case 1 'Auditoria de Cuentas
                 Case 2 ' Cancelaciones
@@ -126,7 +126,9 @@ Public Class frmSvr_ImpReportes
                 Case 7 'Cuentas Abiertas
                     cyrReporte7.Close()
                     cyrReporte7.Dispose()
-                Case 8 ' Corte de Cajero
+                Case 8, 12 ' Corte de Cajero, Ventas meseros por posicion
+                    CType(CrystalReportViewer1.ReportSource, ReportDocument).Close()
+                    CType(CrystalReportViewer1.ReportSource, ReportDocument).Dispose()
                 Case 9 'Auditoria de Descuentos
                     cyrReporte9.Close()
                     cyrReporte9.Dispose()
@@ -136,8 +138,6 @@ Public Class frmSvr_ImpReportes
                 Case 11 'Auditoria de Ventas por supercategoria
                     cyrReporte11.Close()
                     cyrReporte11.Dispose()
-                Case 12 'Auditoria de Propinas 
-
                 Case 13 'Auditoria de Propinas 
                     cyrReporte13.Close()
                     cyrReporte13.Dispose()
@@ -354,8 +354,8 @@ Public Class frmSvr_ImpReportes
                 strRepPos = "15_CorteDeCajero"
                 Select Case mtipRep
                     Case 1, 2, 3, 4
-                        ' Being local, this report object is rebuilt on every call and is not
-                        ' reached by the Closed handler.
+                        ' Being local, this report object is rebuilt on every call; the Closed
+                        ' handler releases it through the viewer.
                         Dim cyrReporte8 As New cyrAudCaj
                         Try
                             ' datTabla is reassigned for each data source. SetDataSource keeps the
@@ -842,8 +842,8 @@ Public Class frmSvr_ImpReportes
                             ' This local has the same name as the form-level cyrReporte13 but is a
                             ' different report class, cyrVtaNumPos. It hides the field only inside
                             ' this Try block, so the tips report held in the field is left
-                            ' untouched. Because it is a local, the Closed handler never reaches
-                            ' it.
+                            ' untouched. Because it is a local, the Closed handler reaches it only
+                            ' through the viewer, so mode 1 releases it here.
                             Dim cyrReporte13 As New cyrVtaNumPos
                             datTabla = modDataView.ToTable
                             cyrReporte13.SetDataSource(datTabla)
@@ -867,6 +867,8 @@ Public Class frmSvr_ImpReportes
                                         cyrReporte13.ExportToDisk(5, strReporte)
                                     Catch ex As Exception
                                     End Try
+                                    cyrReporte13.Close()
+                                    cyrReporte13.Dispose()
                                     Me.Close()
                             End Select
                         Catch ex As Exception
