@@ -839,7 +839,7 @@ Public Class claseGenerarReportes
                 davCdx = dasCdx.Tables("tabCdx").DefaultView
             End If
         Catch ex As Exception
-            davCdx = New DataView
+            If Not davCdx.Table Is Nothing Then davCdx = davCdx.Table.Clone.DefaultView
         Finally
             ' The filled table and its DefaultView are still read after these Dispose calls. The
             ' connection is closed here because the helpers open their own.
