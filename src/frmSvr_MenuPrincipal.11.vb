@@ -550,8 +550,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 davCdx.Item(intI)("aTot") = decTot
             Catch ex As Exception
             End Try
-            If decTotCan <> 0.0 Then
-                davCdx.Item(intI)("aPor") = (decTot / decTotCan) * 100
+            If decTotVta <> 0.0 Then
+                davCdx.Item(intI)("aPor") = (decTot / decTotVta) * 100
             Else
                 davCdx.Item(intI)("aPor") = 0
             End If
