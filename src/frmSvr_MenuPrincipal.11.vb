@@ -12,7 +12,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     ''' <summary>
     ''' Runs whatever SQL is in strVersion, so the caller must set it first. An exception is
-    ''' swallowed and leaves bolError as it was.
+    ''' swallowed and sets bolError.
     ''' </summary>
     Private Sub Actualiza_BDPdv()
 
@@ -27,6 +27,7 @@ Partial Public Class frmSvr_MenuPrincipal
             bolError = False
 
         Catch ex As Exception
+            bolError = True
         Finally
             dapVersion.Dispose()
             cmdVersion.Dispose()
@@ -94,7 +95,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     End Sub
     ''' <summary>
-    ''' Same as Actualiza_BDPdv, except that a failure beeps and sets bolError.
+    ''' Same as Actualiza_BDPdv, except that a failure also beeps.
     ''' </summary>
     Private Sub Actualiza_BDOpe()
 

@@ -149,6 +149,10 @@ Public Class Mantenimiento
         f.Verifica_Version()
         Ejecutar("BDPdv", "UPDATE PdvVersion SET PdvVersion_Vec = @v", "@v", StrDup(250, "0"))
         Assert.DoesNotContain("versión de BDPdv", Log())
+        ' An update this BDPdv cannot take is reported as failed.
+        Asignar(f, "strVersion", "UPDATE PdvVersion SET PdvVersion_Nueva = '1'")
+        Llamar(f, "Actualiza_BDPdv")
+        Assert.True(CBool(Campo(f, "bolError")))
     End Sub
 
     <Fact>
