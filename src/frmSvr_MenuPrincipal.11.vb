@@ -248,6 +248,8 @@ Partial Public Class frmSvr_MenuPrincipal
             davPag = dasPag.Tables("tabPag").DefaultView
 
         Catch ex As Exception
+            strMsgLog = "ERROR Leer_Pag - " & ex.Message.ToString
+            Grabar_ErrLog()
         Finally
             dapPag.Dispose()
             cnnBDPag.Close()
