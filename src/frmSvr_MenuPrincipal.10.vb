@@ -18,7 +18,9 @@ Partial Public Class frmSvr_MenuPrincipal
         '  Este PROCED borra registros viejos de PdvCta, PdvPag etc.   15.Sep.2010
         pbar1.PerformStep()
         ' This first pass only counts PdvCta rows whose PdvCta_StaAbi is "0". That count chooses
-        ' between the partial and the full clear below.
+        ' between the partial and the full clear below; -1 stands for a count that could not be
+        ' taken, so only a real count of 0 leads to the full clear.
+        intCta = -1
         Try     '    1a. RUTINA         15.Sep.2010
             cnnBDSum.ConnectionString = modstrcnnBDPdv
             cnnBDSum.Open()
@@ -26,11 +28,11 @@ Partial Public Class frmSvr_MenuPrincipal
                      " WHERE PdvCta_StaAbi = " & PreparaStr("0")
             cmdSum = New SqlCommand(strSum, cnnBDSum)
             Try
-                ' A failed count leaves intCta at 0, which sends the run down the branch that
+                ' A failed count leaves intCta at -1, which keeps the run off the branch that
                 ' truncates PdvCta and PdvCdx completely.
                 intCta = cmdSum.ExecuteScalar
             Catch ex As Exception
-                intCta = 0
+                intCta = -1
             End Try
         Catch ex As Exception
             strMsgLog = "ERROR Borrar_InfoBD (PdvCta) - " & ex.ToString
@@ -42,9 +44,9 @@ Partial Public Class frmSvr_MenuPrincipal
         Try     '  2a. RUTINA      15.Sep.2010
             cnnBDPdvInfoBd.ConnectionString = modstrcnnBDPdv
             cnnBDPdvInfoBd.Open()
-            ' When rows with StaAbi "0" exist, only the "1" rows are deleted, and the rows that
-            ' remain get Fwd set to "f".
-            If intCta > 0 Then
+            ' When rows with StaAbi "0" exist, or their count failed, only the "1" rows are
+            ' deleted, and the rows that remain get Fwd set to "f".
+            If intCta <> 0 Then
                 strPdv = "DELETE PdvCta" & _
                          " WHERE PdvCta_StaAbi = " & PreparaStr("1")
                 Borrar_Tabla()
