@@ -173,6 +173,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Asignar_conexion()
             Adjuntar_BD()
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         '\\\\\\\\\\\\\\\\\\\\\\ ZONA CRITICA HASTA AQUI-ABRIR DELIVERY \\\\\\\\\\\\\\\\\\\\\\\\\\\\\
@@ -188,6 +189,7 @@ Partial Public Class frmSvr_MenuPrincipal
             strMsgLog = "CIERRE INTERRUMPIDO - " & intStep.ToString & "a"
             Grabar_SvrLog()
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         Asignar_conexion2()
@@ -200,10 +202,11 @@ Partial Public Class frmSvr_MenuPrincipal
             strMsgLog = "CIERRE INTERRUMPIDO - " & intStep.ToString
             Grabar_SvrLog()
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         ' Reports and later steps run against the second database; the previous string is put back
-        ' near the end, and the exit at step 8 returns before that.
+        ' near the end, or before the date is updated at the exit at step 8.
         modstrcnnBDPdvAnt = modstrcnnBDPdv
         modstrcnnBDPdv = modstrcnnBDPdv2
         If bolExisteVta = True Then
@@ -221,7 +224,9 @@ Partial Public Class frmSvr_MenuPrincipal
         If bolCierreDia = False Then
             strMsgLog = "CIERRE INTERRUMPIDO - " & intStep.ToString
             Grabar_SvrLog()
+            modstrcnnBDPdv = modstrcnnBDPdvAnt
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         If bolExisteVta = True Then
