@@ -328,6 +328,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     strVecRep = Mid(strVecEmp, 11, 39) & Mid(strVecEmp, 100, 12) & Mid(strVecEmp, 123, 3)
                 Catch ex As Exception
                     strVecEmp = StrDup(200, "0")
+                    strVecRep = StrDup(54, "0")
                 End Try
                 Try
                     strEmail1 = dr1.Item("aEmail").trim
