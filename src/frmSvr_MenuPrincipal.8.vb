@@ -418,12 +418,14 @@ Partial Public Class frmSvr_MenuPrincipal
                 Try
                     mailClient.Send(mailMessage)
                     bolInter = True
-                    ' Disposing the attachments releases the zip file so Borrar_BKPdv can delete
-                    ' it later.
-                    mailMessage.Attachments.Dispose()
                 Catch Err As Exception
                     strMsgLog = "ERROR 25 2.enviar_EmailBak - " & Err.ToString
                     Grabar_SvrLog()
+                Finally
+                    ' Disposing the attachments releases the zip file so Borrar_BKPdv can delete
+                    ' it later, whether or not the mail was sent.
+                    mailMessage.Attachments.Dispose()
+                    mailClient.Dispose()
                 End Try
             Catch ex As Exception
                 strMsgLog = "ERROR 25 3.enviar_EmailBak - " & ex.ToString
