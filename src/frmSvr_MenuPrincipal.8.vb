@@ -495,6 +495,8 @@ Partial Public Class frmSvr_MenuPrincipal
                                     Try
                                         .AddFiles(strArch)
                                     Catch Err As Exception
+                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+                                        Grabar_ErrLog()
                                     End Try
                                 Case Else
                             End Select
@@ -504,6 +506,8 @@ Partial Public Class frmSvr_MenuPrincipal
                                     Try
                                         .AddFiles(strArch)
                                     Catch Err As Exception
+                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+                                        Grabar_ErrLog()
                                     End Try
                                 Case Else
                             End Select
@@ -511,6 +515,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next
             End With
         Catch Err As Exception
+            strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+            Grabar_ErrLog()
         Finally
             ' Closing in Finally writes out the archive even if adding a folder failed.
             ZipForge.CloseArchive()
@@ -519,6 +525,8 @@ Partial Public Class frmSvr_MenuPrincipal
             ' The copy into the year folder overwrites an existing file of the same name.
             File.Copy(strRuta & "\" & strBKaaaammdd, strPathBdBk & "\" & modAno & "\" & strBKaaaammdd, True)
         Catch Err As Exception
+            strMsgLog = "ERROR 24 Respaldar_BD - " & Err.Message.ToString
+            Grabar_ErrLog()
         End Try
 
         If mSvrBak <> "" Then

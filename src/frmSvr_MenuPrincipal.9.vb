@@ -61,6 +61,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 End Select
             Next
         Catch ex As Exception
+            strMsgLog = "ERROR Respaldar_notas - " + ex.Message.ToString
+            Grabar_ErrLog()
         Finally
             ZipForge.CloseArchive()
         End Try
@@ -69,6 +71,8 @@ Partial Public Class frmSvr_MenuPrincipal
         Try
             FileCopy(strRuta + "\" + strArch, Mid(CurDir(), 1, 2) + "\BakNotas\" + strArch)
         Catch ex As Exception
+            strMsgLog = "ERROR 24 Respaldar_notas - " + ex.Message.ToString
+            Grabar_ErrLog()
         End Try
 
         If mSvrBak <> "" Then
@@ -214,17 +218,23 @@ Partial Public Class frmSvr_MenuPrincipal
                 End Select
             Next
         Catch ex As Exception
+            strMsgLog = "ERROR Respaldar CopSeg - " + ex.Message.ToString
+            Grabar_ErrLog()
         Finally
             ZipForge.CloseArchive()
         End Try
 
         Try
             System.IO.File.Copy(strRuta + "\" & strBKaaaammdd, strPathCs + "\" + modAno + "\" & strBKaaaammdd, False)
-        Catch
+        Catch ex As Exception
+            strMsgLog = "ERROR 24 Respaldar CopSeg - " + ex.Message.ToString
+            Grabar_ErrLog()
         End Try
         Try
             System.IO.File.Copy(strRuta + "\" & strBKaaaammdd, strPathBdBk + "\" + modAno + "\" & strBKaaaammdd, False)
-        Catch
+        Catch ex As Exception
+            strMsgLog = "ERROR 24 Respaldar CopSeg - " + ex.Message.ToString
+            Grabar_ErrLog()
         End Try
         Borrar_BKPdv()
     End Sub
