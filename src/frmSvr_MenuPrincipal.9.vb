@@ -10,7 +10,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     Public Sub Change_Perms(ByVal strCarpeta As String)
         Try
-            Dim strUsuario As String = "Todos"
+            Dim strUsuario As String = System.Security.Principal.WindowsIdentity.GetCurrent().Name
             Dim dirInfo As DirectoryInfo
 
             dirInfo = New DirectoryInfo(strCarpeta)
@@ -26,7 +26,7 @@ Partial Public Class frmSvr_MenuPrincipal
         End Try
 
         Try
-            Dim strUsuario As String = "Everyone"
+            Dim strUsuario As String = System.Security.Principal.WindowsIdentity.GetCurrent().Name
             Dim dirInfo As DirectoryInfo
 
             dirInfo = New DirectoryInfo(strCarpeta)
