@@ -12,7 +12,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     ''' <summary>
     ''' Runs whatever SQL is in strVersion, so the caller must set it first. An exception is
-    ''' swallowed and leaves bolError as it was.
+    ''' swallowed and sets bolError.
     ''' </summary>
     Private Sub Actualiza_BDPdv()
 
@@ -27,6 +27,7 @@ Partial Public Class frmSvr_MenuPrincipal
             bolError = False
 
         Catch ex As Exception
+            bolError = True
         Finally
             dapVersion.Dispose()
             cmdVersion.Dispose()
@@ -94,7 +95,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     End Sub
     ''' <summary>
-    ''' Same as Actualiza_BDPdv, except that a failure beeps and sets bolError.
+    ''' Same as Actualiza_BDPdv, except that a failure also beeps.
     ''' </summary>
     Private Sub Actualiza_BDOpe()
 
@@ -247,6 +248,8 @@ Partial Public Class frmSvr_MenuPrincipal
             davPag = dasPag.Tables("tabPag").DefaultView
 
         Catch ex As Exception
+            strMsgLog = "ERROR Leer_Pag - " & ex.Message.ToString
+            Grabar_ErrLog()
         Finally
             dapPag.Dispose()
             cnnBDPag.Close()
@@ -550,8 +553,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 davCdx.Item(intI)("aTot") = decTot
             Catch ex As Exception
             End Try
-            If decTotCan <> 0.0 Then
-                davCdx.Item(intI)("aPor") = (decTot / decTotCan) * 100
+            If decTotVta <> 0.0 Then
+                davCdx.Item(intI)("aPor") = (decTot / decTotVta) * 100
             Else
                 davCdx.Item(intI)("aPor") = 0
             End If

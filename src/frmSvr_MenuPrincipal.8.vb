@@ -173,6 +173,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Asignar_conexion()
             Adjuntar_BD()
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         '\\\\\\\\\\\\\\\\\\\\\\ ZONA CRITICA HASTA AQUI-ABRIR DELIVERY \\\\\\\\\\\\\\\\\\\\\\\\\\\\\
@@ -188,6 +189,7 @@ Partial Public Class frmSvr_MenuPrincipal
             strMsgLog = "CIERRE INTERRUMPIDO - " & intStep.ToString & "a"
             Grabar_SvrLog()
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         Asignar_conexion2()
@@ -200,10 +202,11 @@ Partial Public Class frmSvr_MenuPrincipal
             strMsgLog = "CIERRE INTERRUMPIDO - " & intStep.ToString
             Grabar_SvrLog()
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         ' Reports and later steps run against the second database; the previous string is put back
-        ' near the end, and the exit at step 8 returns before that.
+        ' near the end, or before the date is updated at the exit at step 8.
         modstrcnnBDPdvAnt = modstrcnnBDPdv
         modstrcnnBDPdv = modstrcnnBDPdv2
         If bolExisteVta = True Then
@@ -221,7 +224,9 @@ Partial Public Class frmSvr_MenuPrincipal
         If bolCierreDia = False Then
             strMsgLog = "CIERRE INTERRUMPIDO - " & intStep.ToString
             Grabar_SvrLog()
+            modstrcnnBDPdv = modstrcnnBDPdvAnt
             Actualizar_FechaBD()
+            bolCierreThread = False
             Exit Sub
         End If
         If bolExisteVta = True Then
@@ -323,6 +328,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     strVecRep = Mid(strVecEmp, 11, 39) & Mid(strVecEmp, 100, 12) & Mid(strVecEmp, 123, 3)
                 Catch ex As Exception
                     strVecEmp = StrDup(200, "0")
+                    strVecRep = StrDup(54, "0")
                 End Try
                 Try
                     strEmail1 = dr1.Item("aEmail").trim
@@ -412,12 +418,14 @@ Partial Public Class frmSvr_MenuPrincipal
                 Try
                     mailClient.Send(mailMessage)
                     bolInter = True
-                    ' Disposing the attachments releases the zip file so Borrar_BKPdv can delete
-                    ' it later.
-                    mailMessage.Attachments.Dispose()
                 Catch Err As Exception
                     strMsgLog = "ERROR 25 2.enviar_EmailBak - " & Err.ToString
                     Grabar_SvrLog()
+                Finally
+                    ' Disposing the attachments releases the zip file so Borrar_BKPdv can delete
+                    ' it later, whether or not the mail was sent.
+                    mailMessage.Attachments.Dispose()
+                    mailClient.Dispose()
                 End Try
             Catch ex As Exception
                 strMsgLog = "ERROR 25 3.enviar_EmailBak - " & ex.ToString
@@ -487,6 +495,8 @@ Partial Public Class frmSvr_MenuPrincipal
                                     Try
                                         .AddFiles(strArch)
                                     Catch Err As Exception
+                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+                                        Grabar_ErrLog()
                                     End Try
                                 Case Else
                             End Select
@@ -496,6 +506,8 @@ Partial Public Class frmSvr_MenuPrincipal
                                     Try
                                         .AddFiles(strArch)
                                     Catch Err As Exception
+                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+                                        Grabar_ErrLog()
                                     End Try
                                 Case Else
                             End Select
@@ -503,6 +515,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next
             End With
         Catch Err As Exception
+            strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+            Grabar_ErrLog()
         Finally
             ' Closing in Finally writes out the archive even if adding a folder failed.
             ZipForge.CloseArchive()
@@ -511,6 +525,8 @@ Partial Public Class frmSvr_MenuPrincipal
             ' The copy into the year folder overwrites an existing file of the same name.
             File.Copy(strRuta & "\" & strBKaaaammdd, strPathBdBk & "\" & modAno & "\" & strBKaaaammdd, True)
         Catch Err As Exception
+            strMsgLog = "ERROR 24 Respaldar_BD - " & Err.Message.ToString
+            Grabar_ErrLog()
         End Try
 
         If mSvrBak <> "" Then
