@@ -389,14 +389,10 @@ Partial Public Class frmSvr_MenuPrincipal
             'menores y mayores de 12 AM
             If (strHor >= mHor1 And strHor >= mHor2) Or (strHor <= mHor1 And strHor <= mHor2) Then
                 bolStaHor = True
-            Else
-                decImp = 0
             End If
         Else
             If strHor >= mHor1 And strHor <= mHor2 Then
                 bolStaHor = True
-            Else
-                decImp = 0
             End If
         End If
     End Sub
