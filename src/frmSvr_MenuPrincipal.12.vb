@@ -146,7 +146,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-
+            strMsgLog = "Rep_14 - " & ex.Message.ToString
+            Grabar_ErrLog()
+            mdecTotCob = 0 : mdecTotAbi = 0 : mdec97 = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()
@@ -201,7 +203,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-
+            strMsgLog = "Calcular_FoliosCancelados - " & ex.Message.ToString
+            Grabar_ErrLog()
+            mImpFolCan = 0 : mTotFolCan = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()

@@ -92,9 +92,12 @@ Partial Public Class frmSvr_MenuPrincipal
                 mdecTotAbi = 0
             End Try
         Catch ex As Exception
+            strMsgLog = "Rep_29 - " & ex.Message.ToString
+            Grabar_ErrLog()
+            mdecTotCob = 0 : mdecTotAbi = 0
         Finally
-            ' Runs whether or not a query failed; a failure skips the remaining totals, which keep
-            ' their earlier values, and the report still opens.
+            ' Runs whether or not a query failed; a failure is logged and leaves both totals at
+            ' zero, and the report still opens.
             cnnBDSum.Close()
             cnnBDSum.Dispose()
         End Try
@@ -319,6 +322,10 @@ Partial Public Class frmSvr_MenuPrincipal
                 mdecTotAbi = 0
             End Try
         Catch ex As Exception
+            strMsgLog = "Rep_30 - " & ex.Message.ToString
+            Grabar_ErrLog()
+            mdec94 = 0 : mCtas = 0 : mPers = 0 : mHom = 0 : mMuj = 0 : mPromCta = 0 : mPromPer = 0
+            mPorCor = 0 : mPorHom = 0 : mPorMuj = 0 : mdecTotAbi = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()

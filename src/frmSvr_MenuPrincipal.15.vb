@@ -349,7 +349,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next intI
 
             Catch ex As Exception
-
+                strMsgLog = "Cargar_GridPromotor - " & ex.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()
@@ -408,7 +409,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-
+            strMsgLog = "Cargar_PorcRot - " & ex.Message.ToString
+            Grabar_ErrLog()
+            decTotCan = 0.0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()

@@ -618,7 +618,8 @@ Partial Public Class frmSvr_MenuPrincipal
     End Sub
     ''' <summary>
     ''' Each call opens a connection, fills a new DataSet from strCdx and points davCdx at its
-    ''' default view. Errors are swallowed, so on failure davCdx still holds the previous view.
+    ''' default view. A failure is logged and leaves davCdx with the previous view's columns and
+    ''' no rows, so the caller's filters and the report still run, on no data.
     ''' </summary>
     Private Sub Exhibe_Ctas()
         Try
@@ -637,6 +638,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
+            strMsgLog = "Exhibe_Ctas - " & ex.Message.ToString
+            Grabar_ErrLog()
+            If Not davCdx.Table Is Nothing Then davCdx = davCdx.Table.Clone.DefaultView
         Finally
             dapCdx.Dispose()
             dasCdx.Dispose()
@@ -665,6 +669,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
+            strMsgLog = "Exhibe_Ctas2 - " & ex.Message.ToString
+            Grabar_ErrLog()
+            If Not davCdx2.Table Is Nothing Then davCdx2 = davCdx2.Table.Clone.DefaultView
         Finally
             dapCdx2.Dispose()
             dasCdx2.Dispose()

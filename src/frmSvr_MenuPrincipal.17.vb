@@ -67,6 +67,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
+                strMsgLog = "Cargar_Grid - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 ' The connections are disposed here, so each load sets the connection string and
                 ' opens them again.
@@ -132,6 +134,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next
 
             Catch exc As Exception
+                strMsgLog = "Cargar_GridHora - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()
@@ -246,7 +250,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
-
+                strMsgLog = "Cargar_GridTipo - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()
@@ -340,6 +345,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
+                strMsgLog = "Cargar_GridEmp - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()

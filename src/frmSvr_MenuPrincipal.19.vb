@@ -56,6 +56,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     Next
 
                 Catch ex As Exception
+                    strMsgLog = "Cargar_GridPro - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 ' Both connections are closed and disposed even when a query fails, and they are
@@ -130,6 +132,8 @@ Partial Public Class frmSvr_MenuPrincipal
 
                     Next
                 Catch ex As Exception
+                    strMsgLog = "Cargar_GridTpo - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 cnnBDSum.Close()
@@ -250,6 +254,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     Next
 
                 Catch ex As Exception
+                    strMsgLog = "Cargar_GridSku - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 cnnBDSum.Close()
@@ -294,6 +300,8 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                     Next
                 Catch ex As Exception
+                    strMsgLog = "Cargar_Porc - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 cnnBDSum.Close()
