@@ -300,7 +300,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPos.Dispose()
             dapPos.Dispose()
-            darPos.Close()
+            If Not darPos Is Nothing Then darPos.Close()
             cnnBDPos.Close()
             cnnBDPos.Dispose()
         End Try

@@ -179,7 +179,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPlu.Dispose()
             dapPlu.Dispose()
-            darPlu.Close()
+            If Not darPlu Is Nothing Then darPlu.Close()
         End Try
     End Sub
 
@@ -203,7 +203,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPlu.Dispose()
             dapPlu.Dispose()
-            darPlu.Close()
+            If Not darPlu Is Nothing Then darPlu.Close()
         End Try
     End Sub
 
