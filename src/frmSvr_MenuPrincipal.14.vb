@@ -585,9 +585,9 @@ Partial Public Class frmSvr_MenuPrincipal
 
         For intI = 0 To davCdx.Count - 1
             Try
-                ' The share divides by the number of distinct check numbers in the view, not by
-                ' the number of checks. Example: a number seen 3 times among 20 numbers gives 15.
-                davCdx.Item(intI).Item("aPor") = (davCdx.Item(intI).Item("aCan") / davCdx.Count) * 100
+                ' The share divides by the number of checks counted above. Example: a number seen
+                ' 3 times among 20 checks gives 15.
+                davCdx.Item(intI).Item("aPor") = (davCdx.Item(intI).Item("aCan") / davCdx2.Count) * 100
             Catch ex As Exception
                 davCdx.Item(intI).Item("aPor") = 0
             End Try

@@ -124,7 +124,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         decTot = 0
                     End Try
                     dr1("aSub") = decTot
-                    If decTot <> 0 Then
+                    If decTotVta <> 0 Then
                         ' Share of total sales. For example, 250 of 1000 gives 25.
                         dr1("aPor") = (decTot / decTotVta) * 100
                     Else

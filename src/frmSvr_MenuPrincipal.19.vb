@@ -124,7 +124,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                         dr1.Item("aSub") = decTot
 
-                        If Not decTot = 0 Then
+                        If Not decTotVta = 0 Then
                             dr1.Item("aPor") = (decTot / decTotVta) * 100
                         Else
                             dr1.Item("aPor") = 0
