@@ -373,7 +373,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     ' Enviar_Email, so changing a slice shifts every later report.
                     strVecEmp = dr1.Item("aVec") : strVecRep = Mid(strVecEmp, 11, 39) & Mid(strVecEmp, 100, 12) & Mid(strVecEmp, 123, 3) & Mid(strVecEmp, 130, 1)
                 Catch ex As Exception
-                    strVecEmp = StrDup(200, "0")
+                    strVecEmp = StrDup(200, "0") : strVecRep = StrDup(55, "0")
                 End Try
                 'Correo de empleado
                 Try
@@ -502,6 +502,9 @@ Partial Public Class frmSvr_MenuPrincipal
                         Grabar_SvrLog()
                     End Try
                 End If
+                ' Disposing the message also releases its attachments when the send failed.
+                mailMsg.Dispose()
+                cliEmailSMTP.Dispose()
 
             Catch ex As Exception
                 strMsgLog = "2.ERROR AL ENVIAR CORREO Attachments.Add(strAdj) - " & ex.ToString
