@@ -146,7 +146,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-
+            strMsgLog = "Rep_14 - " & ex.Message.ToString
+            Grabar_ErrLog()
+            mdecTotCob = 0 : mdecTotAbi = 0 : mdec97 = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()
@@ -201,7 +203,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-
+            strMsgLog = "Calcular_FoliosCancelados - " & ex.Message.ToString
+            Grabar_ErrLog()
+            mImpFolCan = 0 : mTotFolCan = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()
@@ -389,14 +393,10 @@ Partial Public Class frmSvr_MenuPrincipal
             'menores y mayores de 12 AM
             If (strHor >= mHor1 And strHor >= mHor2) Or (strHor <= mHor1 And strHor <= mHor2) Then
                 bolStaHor = True
-            Else
-                decImp = 0
             End If
         Else
             If strHor >= mHor1 And strHor <= mHor2 Then
                 bolStaHor = True
-            Else
-                decImp = 0
             End If
         End If
     End Sub

@@ -67,6 +67,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
+                strMsgLog = "Cargar_Grid - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 ' The connections are disposed here, so each load sets the connection string and
                 ' opens them again.
@@ -122,7 +124,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         decTot = 0
                     End Try
                     dr1("aSub") = decTot
-                    If decTot <> 0 Then
+                    If decTotVta <> 0 Then
                         ' Share of total sales. For example, 250 of 1000 gives 25.
                         dr1("aPor") = (decTot / decTotVta) * 100
                     Else
@@ -132,6 +134,8 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next
 
             Catch exc As Exception
+                strMsgLog = "Cargar_GridHora - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()
@@ -246,7 +250,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
-
+                strMsgLog = "Cargar_GridTipo - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()
@@ -295,7 +300,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPos.Dispose()
             dapPos.Dispose()
-            darPos.Close()
+            If Not darPos Is Nothing Then darPos.Close()
             cnnBDPos.Close()
             cnnBDPos.Dispose()
         End Try
@@ -340,6 +345,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
+                strMsgLog = "Cargar_GridEmp - " & exc.Message.ToString
+                Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
                 cnnBDSum.Dispose()

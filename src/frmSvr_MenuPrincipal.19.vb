@@ -56,6 +56,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     Next
 
                 Catch ex As Exception
+                    strMsgLog = "Cargar_GridPro - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 ' Both connections are closed and disposed even when a query fails, and they are
@@ -122,7 +124,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                         dr1.Item("aSub") = decTot
 
-                        If Not decTot = 0 Then
+                        If Not decTotVta = 0 Then
                             dr1.Item("aPor") = (decTot / decTotVta) * 100
                         Else
                             dr1.Item("aPor") = 0
@@ -130,6 +132,8 @@ Partial Public Class frmSvr_MenuPrincipal
 
                     Next
                 Catch ex As Exception
+                    strMsgLog = "Cargar_GridTpo - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 cnnBDSum.Close()
@@ -175,7 +179,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPlu.Dispose()
             dapPlu.Dispose()
-            darPlu.Close()
+            If Not darPlu Is Nothing Then darPlu.Close()
         End Try
     End Sub
 
@@ -199,7 +203,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPlu.Dispose()
             dapPlu.Dispose()
-            darPlu.Close()
+            If Not darPlu Is Nothing Then darPlu.Close()
         End Try
     End Sub
 
@@ -250,6 +254,8 @@ Partial Public Class frmSvr_MenuPrincipal
                     Next
 
                 Catch ex As Exception
+                    strMsgLog = "Cargar_GridSku - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 cnnBDSum.Close()
@@ -294,6 +300,8 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                     Next
                 Catch ex As Exception
+                    strMsgLog = "Cargar_Porc - " & ex.Message.ToString
+                    Grabar_ErrLog()
                 End Try
             Finally
                 cnnBDSum.Close()
@@ -365,7 +373,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     ' Enviar_Email, so changing a slice shifts every later report.
                     strVecEmp = dr1.Item("aVec") : strVecRep = Mid(strVecEmp, 11, 39) & Mid(strVecEmp, 100, 12) & Mid(strVecEmp, 123, 3) & Mid(strVecEmp, 130, 1)
                 Catch ex As Exception
-                    strVecEmp = StrDup(200, "0")
+                    strVecEmp = StrDup(200, "0") : strVecRep = StrDup(55, "0")
                 End Try
                 'Correo de empleado
                 Try
@@ -494,6 +502,9 @@ Partial Public Class frmSvr_MenuPrincipal
                         Grabar_SvrLog()
                     End Try
                 End If
+                ' Disposing the message also releases its attachments when the send failed.
+                mailMsg.Dispose()
+                cliEmailSMTP.Dispose()
 
             Catch ex As Exception
                 strMsgLog = "2.ERROR AL ENVIAR CORREO Attachments.Add(strAdj) - " & ex.ToString
