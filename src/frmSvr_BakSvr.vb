@@ -17,16 +17,18 @@ Public Class frmSvr_BakSvr
             ' "C:\SierraDocs\Pdv\SvrBak.txt".
             objStreamReader = New System.IO.StreamReader(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\SvrBak.txt")
             strLinea = objStreamReader.ReadLine()
+            objStreamReader.Close()
             ' An empty file makes ReadLine return Nothing and this throws; the Catch then leaves
             ' the box empty.
             strLinea = strLinea.TrimEnd()
             ' The saved line is the license key followed by the instance, so this keeps only what
             ' follows the first six characters.
             txtInstanciaBak.Text = Mid(strLinea, 7)
-            objStreamReader.Close()
         Catch ex As Exception
 
         End Try
+        Leer_SvrPdv()
+        txtInstanciaPdv.Text = strLinea
     End Sub
 
     Private Sub tbaPrincipal_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tbaPrincipal.ButtonClick
@@ -48,7 +50,8 @@ Public Class frmSvr_BakSvr
                     objWriterBak.WriteLine(modClaveLicencia & txtInstanciaBak.Text, False)
                     objWriterBak.Close()
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    Return
                 End Try
                 Try
                     Kill(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\SvrPdv.txt")
@@ -60,7 +63,8 @@ Public Class frmSvr_BakSvr
                     objWriterPdv.WriteLine(txtInstanciaPdv.Text, False)
                     objWriterPdv.Close()
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    Return
                 End Try
                 Beep()
                 MessageBox.Show("Servidor de respaldo registrado...", "Autorizado", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -68,8 +72,10 @@ Public Class frmSvr_BakSvr
             Case 6
                 Try
                     Kill(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\SvrBak.txt")
+                Catch ex As FileNotFoundException
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    Return
                 End Try
                 txtInstanciaBak.Text = ""
                 Beep()
@@ -83,8 +89,8 @@ Public Class frmSvr_BakSvr
         Try
             objStreamReader = New System.IO.StreamReader(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\SvrPdv.txt")
             strLinea = objStreamReader.ReadLine()
-            strLinea = strLinea.TrimEnd()
             objStreamReader.Close()
+            strLinea = strLinea.TrimEnd()
         Catch ex As Exception
 
         End Try

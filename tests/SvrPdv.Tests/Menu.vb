@@ -167,6 +167,40 @@ Public Class MenuJobs
     End Sub
 
     <Fact>
+    Public Sub Servidor_espejo_conserva_el_principal_y_no_se_da_por_grabado_si_falla()
+        Usuario("609", 64)
+        Dim docs As String = Raiz & "/SierraDocs/Pdv/"
+        IO.File.WriteAllText(docs & "SvrPdv.txt", Servidor & vbCrLf)
+        Dim f As frmSvr_MenuPrincipal = Ventana()
+        ' Only the backup server is edited; a window left open after an error is closed.
+        Dim grabar As Func(Of Windows.Forms.Form, Boolean) =
+            Function(v)
+                Dim b As frmSvr_BakSvr = TryCast(v, frmSvr_BakSvr)
+                If b Is Nothing Then Return False
+                If b.Tag Is Nothing Then
+                    b.Tag = "grabando"
+                    b.txtInstanciaBak.Text = "127.0.0.1,14399"
+                    b.BeginInvoke(New Action(Sub() Llamar(b.tbaPrincipal, "OnButtonClick", New Windows.Forms.ToolBarButtonClickEventArgs(b.Grabar))))
+                ElseIf Vistos.Count > 0 Then
+                    b.Close()
+                End If
+                Return True
+            End Function
+        Try
+            Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "609", "clave609", atender:=grabar)
+            Assert.Contains("Autorizado: Servidor de respaldo registrado...", Vistos.Single())
+            Assert.Equal(Servidor, IO.File.ReadAllText(docs & "SvrPdv.txt").TrimEnd())
+            ' A file that cannot be written (a folder stands in its place) is not reported as saved.
+            IO.File.Delete(docs & "SvrBak.txt")
+            IO.Directory.CreateDirectory(docs & "SvrBak.txt")
+            Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "609", "clave609", atender:=grabar)
+            Assert.StartsWith("Error: ", Vistos.Single())
+        Finally
+            If IO.Directory.Exists(docs & "SvrBak.txt") Then IO.Directory.Delete(docs & "SvrBak.txt") Else IO.File.Delete(docs & "SvrBak.txt")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Cambiar_fecha_de_venta_graba_la_nueva_fecha()
         Usuario("607", 47)
         Dim antes As Object = Escalar("BDPdv", "SELECT PdvPrm_FecVta FROM PdvPrm WHERE PdvPrm_Cve = '0001'")
