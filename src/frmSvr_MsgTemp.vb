@@ -38,11 +38,11 @@ Public Class frmSvr_MsgTemp
             Case 1
                 'Color verde
                 Try
-                    ' If the image fails to load, the colour lines below are skipped and the label
-                    ' keeps the designer's red.
-                    Me.BackgroundImage = Image.FromFile((Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\52.Bmp"))
+                    ' The colours come first, so an image that fails to load still leaves the
+                    ' label green.
                     lblMsg.BackColor = Color.Green
                     lblMsg.ForeColor = Color.White
+                    Me.BackgroundImage = Image.FromFile((Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\52.Bmp"))
                 Catch ex As Exception
                 End Try
         End Select
@@ -54,6 +54,10 @@ Public Class frmSvr_MsgTemp
         End If
         Timer1.Enabled = True
         Beep()
+    End Sub
+
+    Private Sub frmSvr_MsgTemp_Disposed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If Not Me.BackgroundImage Is Nothing Then Me.BackgroundImage.Dispose()
     End Sub
 
     Private Sub btnContinuar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
