@@ -36,7 +36,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     If intDiaX > 1 Then
 
                         ' DIA ANTERIOR
-                        strFechaG = Format(mdatFecVta, "yyyyMMdd").ToString
+                        strFechaG = Format(mdatFecVta.AddDays(-1), "yyyyMMdd").ToString
                         ' The date goes into the filter as eight digits: year, then month, then
                         ' day.
                         strSum = "SELECT SUM(avtImp) FROM vwAnvVtaTot WHERE avtFecha = " & PreparaStr(strFechaG)
@@ -256,8 +256,11 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
+            strMsgLog = "Exhibe_Vtas - " & ex.Message.ToString
+            Grabar_ErrLog()
+            ' A failed Fill leaves an empty view, not the rows of an earlier query.
+            davSum = New DataView
         Finally
-            ' Errors are swallowed. If the Fill fails, davSum keeps whatever view it held before.
             dapSum.Dispose()
             dasSum.Dispose()
         End Try
@@ -285,8 +288,8 @@ Partial Public Class frmSvr_MenuPrincipal
 
         'INICIO BITACORA SVRPDV
         strArchBitacora1 = "Bitacora_SvrPdv.log"
-        ' Month and day are not zero-padded, so month 3 and day 5 append "35" after the year.
-        strArchBitacora2 = "Bitacora_SvrPdv" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        ' Month and day are zero-padded, so March 5 appends "0305" after the year.
+        strArchBitacora2 = "Bitacora_SvrPdv" & Format(Today, "yyyyMMdd") & ".log"
         ' Proceso_Bitacora reads strPath1, strPath2, strArchBitacora1 and strArchBitacora2. All
         ' four must be set before each call.
         Proceso_Bitacora()
@@ -294,38 +297,38 @@ Partial Public Class frmSvr_MenuPrincipal
 
         'INICIO BITACORA SVRCMD
         strArchBitacora1 = "Bitacora_SvrCmd.log"
-        strArchBitacora2 = "Bitacora_SvrCmd" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        strArchBitacora2 = "Bitacora_SvrCmd" & Format(Today, "yyyyMMdd") & ".log"
         Proceso_Bitacora()
         'FIN BITACORA SVRCMD
 
         'INICIO BITACORA CIERRE
         strArchBitacora1 = "Bitacora_Cierre.log"
-        strArchBitacora2 = "Bitacora_Cierre" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        strArchBitacora2 = "Bitacora_Cierre" & Format(Today, "yyyyMMdd") & ".log"
         Proceso_Bitacora()
         'FIN BITACORA CIERRE
 
 
         'INICIO BITACORA COMUNICACION ELECTRONICOS
         strArchBitacora1 = "Bitacora_CmdEle.log"
-        strArchBitacora2 = "Bitacora_CmdEle" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        strArchBitacora2 = "Bitacora_CmdEle" & Format(Today, "yyyyMMdd") & ".log"
         Proceso_Bitacora()
         'FIN BITACORA COMUNICACION ELECTRONICOS
 
         'INICIO BITACORA ANVONLINE
         strArchBitacora1 = "Bitacora_Anv.log"
-        strArchBitacora2 = "Bitacora_Anv" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        strArchBitacora2 = "Bitacora_Anv" & Format(Today, "yyyyMMdd") & ".log"
         Proceso_Bitacora()
         'FIN BITACORA ANVONLINE
 
         'INICIO BITACORA AVANTE
         strArchBitacora1 = "Bitacora_Avt.log"
-        strArchBitacora2 = "Bitacora_Avt" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        strArchBitacora2 = "Bitacora_Avt" & Format(Today, "yyyyMMdd") & ".log"
         Proceso_Bitacora()
         'FIN BITACORA AVANTE
 
         'INICIO BITACORA IAR
         strArchBitacora1 = "Bitacora_Iar.log"
-        strArchBitacora2 = "Bitacora_Iar" & Today.Year.ToString & Today.Month.ToString & Today.Day.ToString & ".log"
+        strArchBitacora2 = "Bitacora_Iar" & Format(Today, "yyyyMMdd") & ".log"
         Proceso_Bitacora()
         'FIN BITACORA IAR
     End Sub
@@ -383,10 +386,10 @@ Partial Public Class frmSvr_MenuPrincipal
     End Sub
 
     Public Function RevisarBDPdv() As Boolean
+        Dim sqlCn As New SqlClient.SqlConnection
         Try
 
             Dim sqlCmd As New SqlClient.SqlCommand
-            Dim sqlCn As New SqlClient.SqlConnection
             Dim strSQL As String
 
             sqlCn = New SqlClient.SqlConnection
@@ -562,6 +565,8 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             ' Any failure in creating or altering ends the method here with False. Steps that
             ' already ran stay applied.
+            sqlCn.Close()
+            sqlCn.Dispose()
             Return False
         End Try
 

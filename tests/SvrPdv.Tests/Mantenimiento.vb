@@ -153,7 +153,7 @@ Public Class Mantenimiento
 
     <Fact>
     Public Sub Una_bitacora_de_mas_de_50_MB_pasa_a_BitacoraBak()
-        Dim dir As String = Raiz & "/SierraDocs/Pdv/", hoy As String = Today.Year & Today.Month & Today.Day & ".log"
+        Dim dir As String = Raiz & "/SierraDocs/Pdv/", hoy As String = Format(Today, "yyyyMMdd") & ".log"
         For Each b As String In {"Avt", "Iar"}
             IO.File.Delete(dir & "BitacoraBak/Bitacora_" & b & hoy)
             Using s As New IO.FileStream(dir & "Bitacora_" & b & ".log", IO.FileMode.Create)
