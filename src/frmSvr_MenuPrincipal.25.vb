@@ -125,6 +125,7 @@ Partial Public Class frmSvr_MenuPrincipal
         ' figure is set.
         cnnBDSum.ConnectionString = modstrcnnBDPdv
         cnnBDSum.Open()
+        Try
         ' The account count leaves out 'Certif' rows, but the sales sum below does not, so those
         ' accounts add to sales without adding to mCtas.
         strSum = "SELECT COUNT(PdvCta_Cta) FROM PdvCta WHERE NOT (PdvCta_FolTxt = 'EntEfe' OR PdvCta_FolTxt = 'SalEfe' OR PdvCta_FolTxt = 'Cancel' OR PdvCta_FolTxt = 'Antici' OR PdvCta_FolTxt = 'Certif')"
@@ -254,7 +255,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Exhibe_Cla()
         ' Buckets are fields and keep their values between runs, so they are zeroed before this
         ' run adds into them.
-        For intI = 1 To 5
+        For intI = 0 To 5
             decSubCla(intI) = 0
         Next
         'Cargar 
@@ -384,9 +385,11 @@ Partial Public Class frmSvr_MenuPrincipal
             mintFolMod = 0
         End Try
 
-        ' Every query above shares this one connection, which is closed only here.
-        cnnBDSum.Close()
-        cnnBDSum.Dispose()
+        Finally
+            ' Every query above shares this one connection, which is closed here even when a step fails.
+            cnnBDSum.Close()
+            cnnBDSum.Dispose()
+        End Try
     End Sub
 #End Region
 
