@@ -664,7 +664,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Try
                 Dim aProc = Process.GetProcessesByName("ImpPdv")
 
-                If aProc.Length <= 1 Then
+                If aProc.Length = 0 Then
                     Iniciar_ImpPdv()
                 End If
 

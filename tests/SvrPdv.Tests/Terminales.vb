@@ -178,4 +178,26 @@ Public Class Terminales
             f.Dispose()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub La_ventana_no_arranca_otra_impresion_si_ya_corre_una()
+        Dim venta As String = Environment.GetEnvironmentVariable("programfiles") & "/Sistemas SIERRA/Punto de Venta/"
+        Dim imp As Process = Process.Start(venta & "ImpPdv.exe", Servidor)
+        Dim marca As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImpPdv" & imp.Id, "ImpPdv")
+        Try
+            Assert.True(Esperar(Function() IO.File.Exists(marca) AndAlso Process.GetProcessesByName("ImpPdv").Length > 0, 20))
+            Dim f As frmSvr_MenuPrincipal = Menu()
+            Asignar(f, "strPF", Environment.GetEnvironmentVariable("programfiles"))
+            Mid(mVecPdv, 48, 1) = "1"
+            Dim antes As Integer = IO.File.ReadAllLines(venta & "Ejecuciones.log").Length
+            Llamar(f, "Verifica_ImpPdv")
+            Assert.False(Esperar(Function() IO.File.ReadAllLines(venta & "Ejecuciones.log").Length > antes, 5))
+        Finally
+            ' Ends only the copy of sleep this test's ImpPdv waits on, and with it that ImpPdv.
+            For Each p As Process In Process.GetProcessesByName("ImpPdv")
+                If IO.File.Exists("/proc/" & p.Id & "/stat") AndAlso IO.File.ReadAllText("/proc/" & p.Id & "/stat").Split(")"c)(1).Split(" "c)(2) = imp.Id.ToString Then p.Kill()
+            Next
+            imp.WaitForExit(15000)
+        End Try
+    End Sub
 End Class
