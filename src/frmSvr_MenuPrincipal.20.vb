@@ -442,7 +442,9 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-
+            strMsgLog = "Leer_EysPdv - " & ex.Message.ToString
+            Grabar_ErrLog()
+            davPdvEys = New DataView
         Finally
             dapPdvEys.Dispose()
             dasPdvEys.Dispose()
@@ -494,7 +496,8 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDNom)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-
+            strMsgLog = "Actualiza_datosNom2 - " & ex.Message.ToString
+            Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
         End Try
@@ -627,7 +630,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPdv.Dispose()
             dapPdv.Dispose()
-            darPdv.Close()
+            If darPdv IsNot Nothing Then darPdv.Close()
             cnnBDPdv.Close()
             cnnBDPdv.Dispose()
         End Try

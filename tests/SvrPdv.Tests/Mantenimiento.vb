@@ -53,6 +53,30 @@ Public Class Mantenimiento
         r = t.Rows(2)
         Assert.Equal({348, "00042", "005", New Date(2026, 12, 14), New Date(2026, 12, 14), New Date(2026, 12, 14), "0800", "1630", "0830", 8.5D},
                      {r(0), r(1), r(2), r(4), r(5), r(6), r(7), r(8), r(9), r(10)})
+
+        ' When BDPdv cannot be read, the next day gets no copy of the rows read before, and the error is logged.
+        Dim cnn As String = modstrcnnBDPdv, n As Integer = Log().Length
+        modstrcnnBDPdv = "Data Source=127.0.0.1,1;User ID=sa;Password=x;Initial Catalog=BDPdv;POOLING=FALSE;Connect Timeout=2"
+        Try
+            mdatFecVta = New Date(2026, 12, 15)
+            Llamar(f, "Registrar_EyS")
+        Finally
+            modstrcnnBDPdv = cnn
+        End Try
+        Assert.Equal(0L, CLng(Escalar(nom, "SELECT COUNT(*) FROM NomEys WHERE NomEys_Dia = 349")))
+        Assert.Contains("Leer_EysPdv - ", Log().Substring(n))
+    End Sub
+
+    <Fact>
+    Public Sub Sin_BDPdv_la_lectura_de_parametros_no_aborta_el_arranque()
+        Dim cnn As String = modstrcnnBDPdv
+        modstrcnnBDPdv = "Data Source=127.0.0.1,1;User ID=sa;Password=x;Initial Catalog=BDPdv;POOLING=FALSE;Connect Timeout=2"
+        Try
+            Dim f As New frmSvr_MenuPrincipal
+            Llamar(f, "Leer_PrmPdv")
+        Finally
+            modstrcnnBDPdv = cnn
+        End Try
     End Sub
 
     <Fact>
