@@ -104,7 +104,7 @@ Partial Public Class frmSvr_MenuPrincipal
             rdTkt.Load(strRep)
 
             ' Items whose PLU starts with "88" and voided items are left off the receipt.
-            strCdx = "SELECT aCan, aNomPluL AS aNomL, aUni, aSub AS aExt, aTabIva, aPlu, aVod, aFolTxt " & _
+            strCdx = "SELECT aCan, aNomPluL AS aNomL, aUni, aSub AS aExt, aTabIva, aPlu, aVod, aFolTxt, aIva " & _
                  "FROM   vwCdx " & _
                  "WHERE  NOT (SUBSTRING(aPlu, 1, 2) = '88') AND NOT (aVod = 'V') " & _
                  "AND aFoltxt = " & PreparaStr(strFol)
@@ -323,7 +323,8 @@ Partial Public Class frmSvr_MenuPrincipal
             Grabar_ErrLog()
 
         Finally
-
+            rdTkt.Close()
+            rdTkt.Dispose()
         End Try
 
     End Sub

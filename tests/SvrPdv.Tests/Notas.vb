@@ -22,7 +22,7 @@ Public Class Notas
     <Fact>
     Public Sub El_cierre_escribe_una_nota_por_cuenta_cobrada_sin_repetir_las_hechas()
         Dim vec As String = StrDup(200, "0")
-        Mid(vec, 8, 1) = "1" : Mid(vec, 71, 1) = "1"
+        Mid(vec, 8, 1) = "1" : Mid(vec, 25, 1) = "1" : Mid(vec, 71, 1) = "1"
         Sql("UPDATE PdvPrm SET PdvPrm_Suc = '007', PdvPrm_Tc = 20 WHERE PdvPrm_Cve = '0001'", "UPDATE PdvDat SET PdvDat_NomCom = 'LA FONDA' WHERE PdvDat_Cve = '0001'",
             "DELETE FROM PdvPos", "DELETE FROM PdvCta", "DELETE FROM PdvCdx", "DELETE FROM PdvPag", "DELETE FROM PdvTpo", "DELETE FROM PdvMsg", "DELETE FROM PdvCodBar",
             "DELETE FROM PdvEmp WHERE PdvEmp_Cve IN ('901', '902')", "DELETE FROM PdvPlu WHERE PdvPlu_Cve = '91101'",
@@ -67,6 +67,8 @@ Public Class Notas
         Assert.Matches("\nRow: 2(\.0*)?\tTACOS AL PASTOR\t", n1)
         Assert.Matches("\nRow: 1(\.0*)?\tAGUA\t", n1)
         Assert.DoesNotContain("REFRESCO", n1)
+        ' Flag 25 marks the taxed items with "g".
+        Assert.Matches("\nRow: 2(\.0*)?\tTACOS AL PASTOR\t[^\t]*\t[^\t]*\tg\t", n1)
         Assert.Matches("\nParameter: Total=126(\.0*)?\n", n1)
         Assert.Contains(vbLf & "Parameter: ImporteEnTexto=(CIENTO VEINTISEIS PESOS 00/100 M.N.)" & vbLf, n1)
         Assert.Contains(vbLf & "Parameter: Folio=Folio  1001" & vbLf, n1)
