@@ -19,56 +19,60 @@ Partial Public Class frmSvr_MenuPrincipal
         Exhibe_Tkts()
         ' Opened once before the loop and closed after it, so every folio reuses the same
         ' connections.
-        cnnBDTkt2.ConnectionString = modstrcnnBDPdv
-        cnnBDTkt2.Open()
-        cnnBDCdx.ConnectionString = modstrcnnBDPdv
-        cnnBDCdx.Open()
-        cnnBDPdv.ConnectionString = modstrcnnBDPdv
-        cnnBDPdv.Open()
-        cnnBDCodBar.ConnectionString = modstrcnnBDPdv
-        cnnBDCodBar.Open()
-        For intI As Integer = 0 To (davTkt.Count - 1)
-            Try
-                strFol = davTkt.Item(intI).Item("aFolTxt").Trim
-            Catch exc As Exception
-                strFol = ""
-            End Try
-            Select Case strFol
-                ' Cash in, cash out, certificate and advance folios never get a note. A missing or
-                ' null folio becomes "" and is skipped too.
-                Case "EntEfe", "SalEfe", "Certif", "Antici"
-                Case ""
-                Case Else
-                    strNota = strFol & ".pdf"
-                    ' Only folios without a PDF are built, so repeated runs skip notes already
-                    ' made. strPathNotas is joined without a separator, so it must end with one.
-                    If System.IO.File.Exists(strPathNotas & strNota) = False Then
-                        Leer_strCvePos()
-                        Leer_mForNot()
-                        ' Mid is 1-based, so this reads the 71st character of the till's settings.
-                        ' Only a "1" there makes notes get built. The all-zero fallback from
-                        ' Leer_mForNot reads "0", so no note is made.
-                        If Mid(strVecPos, 71, 1) = "1" Then
-                            Leer_Ticket()
-                            If bolExisteTkt = True Then
-                                Crear_Ticket()
+        Try
+            cnnBDTkt2.ConnectionString = modstrcnnBDPdv
+            cnnBDTkt2.Open()
+            cnnBDCdx.ConnectionString = modstrcnnBDPdv
+            cnnBDCdx.Open()
+            cnnBDPdv.ConnectionString = modstrcnnBDPdv
+            cnnBDPdv.Open()
+            cnnBDCodBar.ConnectionString = modstrcnnBDPdv
+            cnnBDCodBar.Open()
+            For intI As Integer = 0 To (davTkt.Count - 1)
+                Try
+                    strFol = davTkt.Item(intI).Item("aFolTxt").Trim
+                Catch exc As Exception
+                    strFol = ""
+                End Try
+                Select Case strFol
+                    ' Cash in, cash out, certificate and advance folios never get a note. A missing or
+                    ' null folio becomes "" and is skipped too.
+                    Case "EntEfe", "SalEfe", "Certif", "Antici"
+                    Case ""
+                    Case Else
+                        strNota = strFol & ".pdf"
+                        ' Only folios without a PDF are built, so repeated runs skip notes already
+                        ' made. strPathNotas is joined without a separator, so it must end with one.
+                        If System.IO.File.Exists(strPathNotas & strNota) = False Then
+                            Leer_strCvePos()
+                            Leer_mForNot()
+                            ' Mid is 1-based, so this reads the 71st character of the till's settings.
+                            ' Only a "1" there makes notes get built. The all-zero fallback from
+                            ' Leer_mForNot reads "0", so no note is made.
+                            If Mid(strVecPos, 71, 1) = "1" Then
+                                Leer_Ticket()
+                                If bolExisteTkt = True Then
+                                    Crear_Ticket()
+                                End If
                             End If
                         End If
-                    End If
-            End Select
-        Next
-        cnnBDTkt2.Close()
-        cnnBDTkt2.Dispose()
-        cnnBDCdx.Close()
-        cnnBDCdx.Dispose()
-        cnnBDPdv.Close()
-        cnnBDPdv.Dispose()
-        cnnBDCodBar.Close()
-        cnnBDCodBar.Dispose()
+                End Select
+            Next
+        Finally
+            cnnBDTkt2.Close()
+            cnnBDTkt2.Dispose()
+            cnnBDCdx.Close()
+            cnnBDCdx.Dispose()
+            cnnBDPdv.Close()
+            cnnBDPdv.Dispose()
+            cnnBDCodBar.Close()
+            cnnBDCodBar.Dispose()
+        End Try
     End Sub
 
     Private Sub Leer_strCvePos()
         Try
+            strCvePos = ""
             strTkt2 = "SELECT * FROM vwPag WHERE aFolTxt = @aFolTxt"
             ' All readers share cnnBDTkt2, and SqlClient allows one open reader per connection by
             ' default. Each Finally closes the reader before the next query.
@@ -76,7 +80,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdTkt2.Parameters.AddWithValue("@aFolTxt", If(strFol, ""))
             dapTkt2.SelectCommand = New SqlCommand(strTkt2, cnnBDTkt2)
             darTkt2 = cmdTkt2.ExecuteReader
-            ' If vwPag has no row, strCvePos keeps the value from the previous folio.
+            ' If vwPag has no row, strCvePos stays empty, so no till is found for this folio.
             If darTkt2.HasRows AndAlso darTkt2.Read Then
                 Try
                     ' Columns are read by position from SELECT *, so reordering the view's columns
@@ -98,12 +102,14 @@ Partial Public Class frmSvr_MenuPrincipal
 
     Private Sub Leer_mForNot()
         Try
+            strVecPos = StrDup(200, "0")
+            mForNot = "000"
             strTkt2 = "SELECT * FROM vwPos WHERE aCve = @aCve"
             cmdTkt2 = New SqlCommand(strTkt2, cnnBDTkt2)
             cmdTkt2.Parameters.AddWithValue("@aCve", If(strCvePos, ""))
             dapTkt2.SelectCommand = New SqlCommand(strTkt2, cnnBDTkt2)
             darTkt2 = cmdTkt2.ExecuteReader
-            ' If vwPos has no row, strVecPos and mForNot keep the values from the previous folio.
+            ' If vwPos has no row, strVecPos and mForNot keep the all-zero and "000" fallbacks.
             If darTkt2.HasRows AndAlso darTkt2.Read Then
                 Try
                     strVecPos = darTkt2.GetString(5)
@@ -142,6 +148,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch exc As Exception
             strMsgLog = "Exhibe_Tkts - " & exc.Message.ToString
             Grabar_ErrLog()
+            davTkt = New DataView
         Finally
             ' Fill loads the rows into memory, so davTkt stays readable after the adapter and
             ' connection are released.
@@ -190,6 +197,9 @@ Partial Public Class frmSvr_MenuPrincipal
             Try
                 darTkt2 = cmdTkt2.ExecuteReader
             Catch exc As Exception
+                strMsgLog = "Leer_Tkt - " & exc.Message.ToString
+                Grabar_ErrLog()
+                Exit Sub
             End Try
             If darTkt2.HasRows AndAlso darTkt2.Read Then
                 Try
@@ -225,7 +235,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     decDlls = decTotTot / mdecTc
                     decDlls = Math.Round(decDlls, 2)
                 Catch exc As Exception
-                    mdecDlls = 0
+                    decDlls = 0
                 End Try
                 Try
                     strPosX = CType(darTkt2.GetString(3), String)
