@@ -30,14 +30,15 @@ Partial Public Class frmSvr_MenuPrincipal
         clsCodBar_Aux.CodeType = Barcode.CODE128
         'Recuperamos la imagen creada en el intancia Barcode128.
         Try
-            Dim bmtImagenTemporal As Bitmap = New Bitmap(clsCodBar_Aux.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.WhiteSmoke))
+            Dim imgCodBar As System.Drawing.Image = clsCodBar_Aux.CreateDrawingImage(System.Drawing.Color.Black, System.Drawing.Color.WhiteSmoke)
+            Dim bmtImagenTemporal As Bitmap = New Bitmap(imgCodBar)
             'Creamos un objeto Bitmap con las dimensiones del mismo que el obtenido del intancia Barcode128.
             Dim bmtImagenCB As System.Drawing.Image = New Bitmap(bmtImagenTemporal.Width, bmtImagenTemporal.Height)
             'Creamos un objeto Graphics para poder manipular de forma gráfica la imagen.
             Dim objGraphics As Graphics = Graphics.FromImage(bmtImagenCB)
             ' A new Bitmap starts transparent. Filling it white first keeps uncovered pixels white
             ' in the JPEG, which has no alpha channel.
-            objGraphics.FillRectangle(New SolidBrush(System.Drawing.Color.White), 0, 0, bmtImagenTemporal.Width, bmtImagenTemporal.Height)
+            objGraphics.FillRectangle(Brushes.White, 0, 0, bmtImagenTemporal.Width, bmtImagenTemporal.Height)
             objGraphics.DrawImage(bmtImagenTemporal, 0, 0)
             'Pintamos la imagen.
             Try
@@ -52,6 +53,10 @@ Partial Public Class frmSvr_MenuPrincipal
             Using fsCodBar As New FileStream(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\CodBar.jpg", FileMode.Create)
                 bmtImagenCB.Save(fsCodBar, ImageFormat.Jpeg)
             End Using
+            objGraphics.Dispose()
+            bmtImagenCB.Dispose()
+            bmtImagenTemporal.Dispose()
+            imgCodBar.Dispose()
         Catch ex As Exception
         End Try
     End Sub
@@ -306,6 +311,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davSum = dasSum.Tables("tabSum").DefaultView
             End If
         Catch ex As Exception
+            davSum = New DataView
         Finally
             dapSum.Dispose()
             dasSum.Dispose()
@@ -461,6 +467,7 @@ Partial Public Class frmSvr_MenuPrincipal
             drwCdx.Item("aAct") = decAct
             drwCdx.Item("aDif") = decDif
             drwCdx.Item("aPor") = decPor
+            drwCdx.EndEdit()
         Catch ex As Exception
         End Try
     End Sub
