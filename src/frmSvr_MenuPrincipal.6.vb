@@ -73,6 +73,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Grabar_Cierre()
                 Reiniciar_Servidor()
                 Application.Exit()
+                Exit Sub
             ElseIf intCie = 1 Then
                 strMsgLog = "CIERRE AUTOMATICO INTERRUMPIDO - YA HIZO EL CIERRE DEL " & mdatFecVta.ToShortDateString
                 Grabar_SvrLog()
@@ -82,6 +83,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Actualizar_FechaCierre()
                 Reiniciar_Servidor()
                 Application.Exit()
+                Exit Sub
             End If
         End If
 
@@ -104,6 +106,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Grabar_Cierre()
             Reiniciar_Servidor()
             Application.Exit()
+            Exit Sub
         End If
 
         ' Only a manual close needs sales. If the count query fails, it is treated as zero sales
@@ -135,6 +138,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Grabar_Cierre()
                 Reiniciar_Servidor()
                 Application.Exit()
+                Exit Sub
             End If
         End If
 
@@ -227,7 +231,8 @@ Partial Public Class frmSvr_MenuPrincipal
             strStaCie = "0"
             Grabar_Cierre()
             strTipo = "P"
-            strActividad = "Cierre manual en Servidor Pos "
+            If intCie = 0 Then strActividad = "Cierre manual en Servidor Pos "
+            If intCie = 1 Then strActividad = "Cierre automatico en Servidor Pos "
             Registra_seguridad()
         End If
         strMsgLog = "CIERRA SERVIDOR POS"

@@ -16,10 +16,10 @@ Public Class Cierre
     Private Shared ReadOnly Espejo As String = Raiz & "/Espejo/BakPdv/" & Today.Year & "/"
     Private Shared Salida As New Text.StringBuilder
 
-    ''' <summary>The child's work: a(0) "manual" (menu, login, Yes) or "auto" (Timer2 at the close time).</summary>
+    ''' <summary>The child's work: a(0) "manual" (menu, login, Yes) or "auto" (Timer2 at the close time); a(1) "sinCie": CiePdv cannot be started.</summary>
     Public Shared Sub Hijo(ByVal a As String())
         Dim f As frmSvr_MenuPrincipal = Menu()
-        Asignar(f, "strPF", Pf)
+        Asignar(f, "strPF", If(a.Length > 1, Pf & "/sinCie", Pf))
         Asignar(f, "intSleep", 200) ' the close's pauses for the server, shortened
         modClaveUsuarioAcceso = "9999" : modNombreUsuarioAcceso = "Servidor POS" : modNombreEmpresa = "Fonda Prueba"
         Llamar(f, "Verifica_CarpetasPdv")
@@ -170,6 +170,14 @@ Public Class Cierre
             Assert.Equal(CInt(caso(5)) = 0, Ejecuciones().Substring(antes).Contains(vbTab & "CiePdv" & vbTab))
             Assert.Equal(If(CInt(caso(5)) = 0, "0", ""), Left(Bitacora("Bitacora_Cierre.log"), 1))
             Assert.Equal(caso(4).ToString().StartsWith("YA"), File.Exists(Zip))
+        Next
+        ' when CiePdv cannot be started the program does not end, and the close still stops
+        For Each fecha As Date In {Today, Today.AddDays(1)}
+            Dia_de_venta(Vector(), fecha)
+            If fecha = Today Then File.WriteAllText(Zip, "")
+            Assert.True(3 = Correr("manual sinCie"), Salida.ToString())
+            Assert.Equal(3L, Cuenta("BDPdv", "PdvCta"))
+            Assert.Equal(fecha, CDate(Escalar("BDPdv", "SELECT PdvPrm_FecVta FROM PdvPrm")))
         Next
     End Sub
 
