@@ -14,6 +14,8 @@ Imports System.Drawing.Printing
 Partial Public Class frmSvr_MenuPrincipal
     Inherits System.Windows.Forms.Form
 
+    Private strIpPosN As String
+
     Private Sub Leer_LicEnSvrSie()
         bolError = True
         strLicSiePc = strClaveLicencia & "_" & mLicPc
@@ -194,7 +196,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     Private Sub Leer_PosNum()
         'Carga el archivo Pos
-        strIpPosCnx = ""
+        strIpPosN = ""
         strServerPosSta = ""
 
         Try
@@ -220,9 +222,9 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
 
                     Try
-                        strIpPosCnx = darPosN.GetString(13).Trim
+                        strIpPosN = darPosN.GetString(13).Trim
                     Catch ex As Exception
-                        strIpPosCnx = ""
+                        strIpPosN = ""
                     End Try
 
                     bolExistePos = True
@@ -273,6 +275,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Dim bytReceived() As Byte
         Dim streamToClient As System.Net.Sockets.NetworkStream
         Dim bytSend() As Byte
+        Dim tcpClient As System.Net.Sockets.TcpClient = Nothing
 
         Try
             'Indicates the state (started or stopped) of the service
@@ -289,7 +292,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Try
                     'Fuerza el bloqueo de los intentos de conexión hasta que se haya recibido y aceptado una conexión
                     'Rechaza la conexión si su remota punto de conexión excede el tiempo de espera
-                    Dim tcpClient As System.Net.Sockets.TcpClient = ServerSocket.AcceptTcpClient
+                    tcpClient = ServerSocket.AcceptTcpClient
                     tcpClient.ReceiveTimeout = 10000
                     tcpClient.SendTimeout = 10000
                     strNumIpPos = tcpClient.Client.RemoteEndPoint.ToString.Split(":")(0)
@@ -319,6 +322,9 @@ Partial Public Class frmSvr_MenuPrincipal
                     streamToClient.Write(bytSend, 0, bytSend.Length)
                     tcpClient.Close()
                 Catch ex As Exception
+                    strMsgLog = "ERROR Listen_Service - " & ex.Message.ToString
+                    Grabar_ErrLog()
+                    If tcpClient IsNot Nothing Then tcpClient.Close()
                 End Try
             End While
 
@@ -493,6 +499,8 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
         Catch ex As Exception
             Return "XX"
+        Finally
+            If tcpClient IsNot Nothing Then tcpClient.Close()
         End Try
     End Function
 

@@ -120,9 +120,29 @@ Public Class Terminales
             mPosAut = "1"
             Assert.Equal("03", Registrar("02"))
             Assert.Equal("0|", Sta("02"))
+            ' a terminal that sends nothing is hung up on once the server's read times out
+            Using c As New TcpClient("127.0.0.1", 9000)
+                c.ReceiveTimeout = 15000
+                Assert.Equal(0, c.GetStream().Read(New Byte(0) {}, 0, 1))
+            End Using
         Finally
             Parar(f)
             caja.Parar()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub El_registro_deja_la_ip_del_sondeo_en_curso()
+        Cajas("01|0|", "02|1|127.0.0.2")
+        Dim f As frmSvr_MenuPrincipal = Menu()
+        Dim h As IntPtr = f.Handle
+        Try
+            mPosAut = "2"
+            Asignar(f, "strIpPosCnx", "127.0.0.2") ' the poll thread, between reading terminal 02 and writing it back
+            Llamar(f, "Verificar_Pos", "01")
+            Assert.Equal("127.0.0.2", Campo(f, "strIpPosCnx"))
+        Finally
+            f.Dispose()
         End Try
     End Sub
 
