@@ -55,6 +55,7 @@ Partial Public Class frmSvr_MenuPrincipal
             bolExisteCryRep = False
             bolCerrar = True
             Application.Exit()
+            Exit Sub
          End If
       End If
 
@@ -385,7 +386,8 @@ Partial Public Class frmSvr_MenuPrincipal
       lblVersion.Text = "Versión  " & strVerNum & "  " & strVerFec
 
       strNomPC = SystemInformation.ComputerName.ToString
-      If strUltVer > strVerNum Then
+      Dim verUlt, verNum As System.Version
+      If System.Version.TryParse(strUltVer, verUlt) AndAlso System.Version.TryParse(strVerNum, verNum) AndAlso verUlt > verNum Then
          lblNvaVer.Visible = True
          lblNvaVer.Text = mNvaVer
       Else
@@ -461,9 +463,10 @@ Partial Public Class frmSvr_MenuPrincipal
       lblStatus.ForeColor = Color.Black
       lblStatus.BackColor = Color.WhiteSmoke
       Try
-         Dim srCierre As StreamReader = _
+         Using srCierre As StreamReader = _
             New StreamReader(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Bitacora_Cierre.log")
-         strLinea = srCierre.ReadLine()
+            strLinea = srCierre.ReadLine()
+         End Using
          Dim arrLin() As String
          Dim strStatus As String
          arrLin = Split(strLinea, "|")
@@ -481,8 +484,9 @@ Partial Public Class frmSvr_MenuPrincipal
          GroupBox7.Text = "Ultimo cierre  -  Venta del día " & arrLin(1)
 
          lblStatus.Text = Mid(arrLin(0), 2) & "  " & strMsgLog
-         srCierre.Close()
       Catch ex As Exception
+         strMsgLog = "ERROR frmSvr_MenuPrincipal_Load - " & ex.Message.ToString
+         Grabar_ErrLog()
       End Try
 
       If mRes = 1 Then
