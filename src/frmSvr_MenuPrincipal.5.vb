@@ -418,7 +418,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 strMsgLog = "ERROR Actualizar_Web - " + ex.Message.ToString
                 Grabar_ErrLog()
             Finally
-                dapPrm.Dispose()
+                dapDatos.Dispose()
             End Try
         End If
     End Sub
