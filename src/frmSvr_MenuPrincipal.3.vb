@@ -485,8 +485,6 @@ Partial Public Class frmSvr_MenuPrincipal
 
          lblStatus.Text = Mid(arrLin(0), 2) & "  " & strMsgLog
       Catch ex As Exception
-         strMsgLog = "ERROR frmSvr_MenuPrincipal_Load - " & ex.Message.ToString
-         Grabar_ErrLog()
       End Try
 
       If mRes = 1 Then

@@ -322,8 +322,6 @@ Partial Public Class frmSvr_MenuPrincipal
                     streamToClient.Write(bytSend, 0, bytSend.Length)
                     tcpClient.Close()
                 Catch ex As Exception
-                    strMsgLog = "ERROR Listen_Service - " & ex.Message.ToString
-                    Grabar_ErrLog()
                     If tcpClient IsNot Nothing Then tcpClient.Close()
                 End Try
             End While
