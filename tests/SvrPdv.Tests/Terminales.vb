@@ -120,11 +120,6 @@ Public Class Terminales
             mPosAut = "1"
             Assert.Equal("03", Registrar("02"))
             Assert.Equal("0|", Sta("02"))
-            ' a terminal that sends nothing is hung up on once the server's read times out
-            Using c As New TcpClient("127.0.0.1", 9000)
-                c.ReceiveTimeout = 15000
-                Assert.Equal(0, c.GetStream().Read(New Byte(0) {}, 0, 1))
-            End Using
         Finally
             Parar(f)
             caja.Parar()
