@@ -148,7 +148,9 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             strMsgLog = "Rep_14 - " & ex.Message.ToString
             Grabar_ErrLog()
-            mdecTotCob = 0 : mdecTotAbi = 0 : mdec97 = 0
+            mdecTotCob = 0
+            mdecTotAbi = 0
+            mdec97 = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()
@@ -205,7 +207,8 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             strMsgLog = "Calcular_FoliosCancelados - " & ex.Message.ToString
             Grabar_ErrLog()
-            mImpFolCan = 0 : mTotFolCan = 0
+            mImpFolCan = 0
+            mTotFolCan = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()

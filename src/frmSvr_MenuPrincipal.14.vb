@@ -94,7 +94,8 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             strMsgLog = "Rep_29 - " & ex.Message.ToString
             Grabar_ErrLog()
-            mdecTotCob = 0 : mdecTotAbi = 0
+            mdecTotCob = 0
+            mdecTotAbi = 0
         Finally
             ' Runs whether or not a query failed; a failure is logged and leaves both totals at
             ' zero, and the report still opens.
@@ -324,8 +325,17 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             strMsgLog = "Rep_30 - " & ex.Message.ToString
             Grabar_ErrLog()
-            mdec94 = 0 : mCtas = 0 : mPers = 0 : mHom = 0 : mMuj = 0 : mPromCta = 0 : mPromPer = 0
-            mPorCor = 0 : mPorHom = 0 : mPorMuj = 0 : mdecTotAbi = 0
+            mdec94 = 0
+            mCtas = 0
+            mPers = 0
+            mHom = 0
+            mMuj = 0
+            mPromCta = 0
+            mPromPer = 0
+            mPorCor = 0
+            mPorHom = 0
+            mPorMuj = 0
+            mdecTotAbi = 0
         Finally
             cnnBDSum.Close()
             cnnBDSum.Dispose()

@@ -619,7 +619,7 @@ Partial Public Class frmSvr_MenuPrincipal
     ''' <summary>
     ''' Each call opens a connection, fills a new DataSet from strCdx and points davCdx at its
     ''' default view. A failure is logged and leaves davCdx with the previous view's columns and
-    ''' no rows, so the caller's filters and the report still run, on no data.
+    ''' no rows, so the caller's row loops and the report find no data.
     ''' </summary>
     Private Sub Exhibe_Ctas()
         Try

@@ -96,7 +96,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdTkt2.Dispose()
             dapTkt2.Dispose()
-            darTkt2.Close()
+            If Not darTkt2 Is Nothing Then darTkt2.Close()
         End Try
     End Sub
 
@@ -129,7 +129,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdTkt2.Dispose()
             dapTkt2.Dispose()
-            darTkt2.Close()
+            If Not darTkt2 Is Nothing Then darTkt2.Close()
         End Try
     End Sub
 
@@ -313,7 +313,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdTkt2.Dispose()
             dapTkt2.Dispose()
-            darTkt2.Close()
+            If Not darTkt2 Is Nothing Then darTkt2.Close()
         End Try
     End Sub
 

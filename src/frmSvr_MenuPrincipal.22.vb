@@ -15,7 +15,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     Private Sub Crear_Ticket()
         Dim blnStaNR As Boolean = True
-        Dim rdTkt As New ReportDocument
+        Dim rdTkt As ReportDocument
         ' The note template is chosen from mBolStaNR. If cyrNotaC plus mForNot is missing, the
         ' "000" template is used instead.
         mBolStaNR = False

@@ -376,7 +376,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPdv.Dispose()
             dapPdv.Dispose()
-            If darPdv IsNot Nothing Then darPdv.Close()
+            If Not darPdv Is Nothing Then darPdv.Close()
             cnnBDPdv.Close()
             cnnBDPdv.Dispose()
         End Try

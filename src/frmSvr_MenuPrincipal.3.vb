@@ -386,8 +386,8 @@ Partial Public Class frmSvr_MenuPrincipal
       lblVersion.Text = "Versión  " & strVerNum & "  " & strVerFec
 
       strNomPC = SystemInformation.ComputerName.ToString
-      Dim verUlt, verNum As System.Version
-      If System.Version.TryParse(strUltVer, verUlt) AndAlso System.Version.TryParse(strVerNum, verNum) AndAlso verUlt > verNum Then
+      Dim objVerUlt, objVerNum As System.Version
+      If System.Version.TryParse(strUltVer, objVerUlt) AndAlso System.Version.TryParse(strVerNum, objVerNum) AndAlso objVerUlt > objVerNum Then
          lblNvaVer.Visible = True
          lblNvaVer.Text = mNvaVer
       Else

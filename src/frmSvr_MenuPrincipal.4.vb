@@ -403,8 +403,8 @@ Partial Public Class frmSvr_MenuPrincipal
             cnnBDCta.ConnectionString = modstrcnnBDPdv
             cnnBDCta.Open()
             ' Reuses whatever query strCta last held, so this only lists accounts after Exhibe_Cta
-            ' has built that query; an error is logged and leaves the list empty, and nothing is
-            ' bound to a grid.
+            ' has built that query; an error is logged and leaves the list as it was, and nothing
+            ' is bound to a grid.
             Me.dapCta.SelectCommand = New SqlCommand(strCta, cnnBDCta)
             Me.dasCta = New DataSet
             Me.dapCta.Fill(dasCta, "tabCta")
@@ -419,7 +419,6 @@ Partial Public Class frmSvr_MenuPrincipal
 
             End If
         Catch ex As Exception
-            davCta = New DataView
             strMsgLog = "ERROR Verificar_Ctas - " & ex.Message.ToString()
             Grabar_ErrLog()
         Finally

@@ -14,8 +14,6 @@ Imports System.Drawing.Printing
 Partial Public Class frmSvr_MenuPrincipal
     Inherits System.Windows.Forms.Form
 
-    Private strIpPosN As String
-
     Private Sub Leer_LicEnSvrSie()
         bolError = True
         strLicSiePc = strClaveLicencia & "_" & mLicPc
@@ -236,7 +234,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Finally
             cmdPosN.Dispose()
             dapPosN.Dispose()
-            darPosN.Close()
+            If Not darPosN Is Nothing Then darPosN.Close()
             cnnBDPosN.Close()
             cnnBDPosN.Dispose()
         End Try

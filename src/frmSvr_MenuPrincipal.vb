@@ -25,6 +25,7 @@ Partial Public Class frmSvr_MenuPrincipal
     Private strRespuesta As String
     Private strNumPosCnx As String
     Private strIpPosCnx As String
+    Private strIpPosN As String
     Private strPosStaCnx As String
     Private strStatus As String
     Private strServerPosSta As String
