@@ -140,36 +140,6 @@ Public Class MenuJobs
         Usuario("606", 64)
         Dim docs As String = Raiz & "/SierraDocs/Pdv/"
         IO.File.Delete(docs & "SvrBak.txt")
-        Dim f As frmSvr_MenuPrincipal = Ventana()
-        Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "606", "clave606", atender:=
-            Function(v)
-                Dim b As frmSvr_BakSvr = TryCast(v, frmSvr_BakSvr)
-                If b Is Nothing Then Return False
-                If b.Tag Is Nothing Then
-                    b.Tag = "grabando"
-                    b.txtInstanciaBak.Text = "127.0.0.1,14399"
-                    b.txtInstanciaPdv.Text = Servidor
-                    b.BeginInvoke(New Action(Sub() Llamar(b.tbaPrincipal, "OnButtonClick", New Windows.Forms.ToolBarButtonClickEventArgs(b.Grabar))))
-                End If
-                Return True
-            End Function)
-        Assert.Contains("Autorizado: Servidor de respaldo registrado...", Vistos.Single())
-        Assert.Equal("000001127.0.0.1,14399", IO.File.ReadAllText(docs & "SvrBak.txt").TrimEnd())
-        Assert.Equal(Servidor, IO.File.ReadAllText(docs & "SvrPdv.txt").TrimEnd())
-        Try
-            Llamar(f, "Leer_SvrBak")
-            Llamar(f, "Asignar_modSvrSql")
-            Assert.Equal("127.0.0.1,14399", modSvrSql)
-        Finally
-            modSvrSql = Servidor
-            IO.File.Delete(docs & "SvrBak.txt")
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub Servidor_espejo_conserva_el_principal_y_no_se_da_por_grabado_si_falla()
-        Usuario("609", 64)
-        Dim docs As String = Raiz & "/SierraDocs/Pdv/"
         IO.File.WriteAllText(docs & "SvrPdv.txt", Servidor & vbCrLf)
         Dim f As frmSvr_MenuPrincipal = Ventana()
         ' Only the backup server is edited; a window left open after an error is closed.
@@ -187,15 +157,22 @@ Public Class MenuJobs
                 Return True
             End Function
         Try
-            Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "609", "clave609", atender:=grabar)
+            Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "606", "clave606", atender:=grabar)
             Assert.Contains("Autorizado: Servidor de respaldo registrado...", Vistos.Single())
+            Assert.Equal("000001127.0.0.1,14399", IO.File.ReadAllText(docs & "SvrBak.txt").TrimEnd())
+            ' The point-of-sale server the window loaded is saved back unchanged.
             Assert.Equal(Servidor, IO.File.ReadAllText(docs & "SvrPdv.txt").TrimEnd())
+            Llamar(f, "Leer_SvrBak")
+            Llamar(f, "Asignar_modSvrSql")
+            Assert.Equal("127.0.0.1,14399", modSvrSql)
+            modSvrSql = Servidor
             ' A file that cannot be written (a folder stands in its place) is not reported as saved.
             IO.File.Delete(docs & "SvrBak.txt")
             IO.Directory.CreateDirectory(docs & "SvrBak.txt")
-            Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "609", "clave609", atender:=grabar)
+            Correr(f, "DefinirSvrBakToolStripMenuItem_Click", "606", "clave606", atender:=grabar)
             Assert.StartsWith("Error: ", Vistos.Single())
         Finally
+            modSvrSql = Servidor
             If IO.Directory.Exists(docs & "SvrBak.txt") Then IO.Directory.Delete(docs & "SvrBak.txt") Else IO.File.Delete(docs & "SvrBak.txt")
         End Try
     End Sub
