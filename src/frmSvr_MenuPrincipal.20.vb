@@ -284,12 +284,14 @@ Partial Public Class frmSvr_MenuPrincipal
                         + "Initial Catalog=" + modstrBDNom + ";" _
                         + "POOLING=FALSE"
         If PruebaConexion_BDNom() = "" Then
+            ' The day's rows are read first; when they can't be read, the payroll keeps the rows
+            ' it has.
+            Leer_EysPdv()
+            If davPdvEys Is Nothing Then Exit Sub
             ' Rows for this day are deleted before loading, so running it again replaces the day's
             ' records instead of duplicating them. Borrar_EyS opens and closes cnnBDNom itself, so
             ' it has to run before the loop opens it.
             Borrar_EyS()
-
-            Leer_EysPdv()
 
             Try
                 ' Earlier helpers closed and disposed these connections, so ConnectionString is
@@ -444,7 +446,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             strMsgLog = "Leer_EysPdv - " & ex.Message.ToString
             Grabar_ErrLog()
-            davPdvEys = New DataView
+            davPdvEys = Nothing
         Finally
             dapPdvEys.Dispose()
             dasPdvEys.Dispose()

@@ -63,6 +63,8 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
             strMsgLog = "ERROR Respaldar_notas - " + ex.Message.ToString
             Grabar_ErrLog()
+            ' A broken archive is neither copied over the last good backup nor followed by the delete.
+            Exit Sub
         Finally
             ZipForge.CloseArchive()
         End Try

@@ -150,6 +150,22 @@ Public Class Cierre
         Finally
             Ejecutar("master", "EXEC sp_detach_db 'Cierre7'")
         End Try
+
+        ' A notes archive that can't be built is not copied over the last good one.
+        Dim notas As String = Raiz & "/SierraDocs/Pdv/Pdf/Notas/" & Today.Year
+        Directory.CreateDirectory(notas)
+        File.Delete(notas & "/roto.pdf")
+        Process.Start("ln", "-s nada """ & notas & "/roto.pdf""").WaitForExit()
+        File.WriteAllText(Espejo & "Notas_" & Today.Year & ".zip", "previo")
+        Dim f As frmSvr_MenuPrincipal = Menu(), dir As String = CurDir()
+        modAno = Today.Year.ToString
+        Try
+            Llamar(f, "Respaldar_Notas")
+        Finally
+            File.Delete(notas & "/roto.pdf")
+            ChDir(dir)
+        End Try
+        Assert.Equal("previo", File.ReadAllText(Espejo & "Notas_" & Today.Year & ".zip"))
     End Sub
 
     <Fact>

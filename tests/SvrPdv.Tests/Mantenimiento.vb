@@ -54,16 +54,15 @@ Public Class Mantenimiento
         Assert.Equal({348, "00042", "005", New Date(2026, 12, 14), New Date(2026, 12, 14), New Date(2026, 12, 14), "0800", "1630", "0830", 8.5D},
                      {r(0), r(1), r(2), r(4), r(5), r(6), r(7), r(8), r(9), r(10)})
 
-        ' When BDPdv cannot be read, the next day gets no copy of the rows read before, and the error is logged.
+        ' When BDPdv cannot be read, the day's rows in the payroll stay as they were, and the error is logged.
         Dim cnn As String = modstrcnnBDPdv, n As Integer = Log().Length
         modstrcnnBDPdv = "Data Source=127.0.0.1,1;User ID=sa;Password=x;Initial Catalog=BDPdv;POOLING=FALSE;Connect Timeout=2"
         Try
-            mdatFecVta = New Date(2026, 12, 15)
             Llamar(f, "Registrar_EyS")
         Finally
             modstrcnnBDPdv = cnn
         End Try
-        Assert.Equal(0L, CLng(Escalar(nom, "SELECT COUNT(*) FROM NomEys WHERE NomEys_Dia = 349")))
+        Assert.Equal(3, Tabla(nom, "SELECT * FROM NomEys").Rows.Count)
         Assert.Contains("Leer_EysPdv - ", Log().Substring(n))
     End Sub
 

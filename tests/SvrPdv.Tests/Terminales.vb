@@ -25,11 +25,13 @@ Public Class Terminales
     ''' <summary>Ends both threads (the listener never ends by itself) and frees port 9000.</summary>
     Private Shared Sub Parar(ByVal f As frmSvr_MenuPrincipal)
         Asignar(f, "bolRunning", False)
-        Dim s As TcpListener = Campo(f, "ServerSocket")
-        If s IsNot Nothing Then s.Stop()
+        ' Aborted while it waits in Accept: once the socket is stopped it spins on the failed
+        ' Accept, and Mono can crash aborting a thread that is throwing.
         Dim t As Thread = Campo(f, "thrListen")
         t.Abort()
         t.Join(5000)
+        Dim s As TcpListener = Campo(f, "ServerSocket")
+        If s IsNot Nothing Then s.Stop()
         Esperar(Function() Not CType(Campo(f, "trhActualizarCnxPos"), Thread).IsAlive, 20)
         f.Dispose()
     End Sub
