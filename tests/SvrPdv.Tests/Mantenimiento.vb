@@ -56,7 +56,7 @@ Public Class Mantenimiento
 
         ' When BDPdv cannot be read, the day's rows in the payroll stay as they were, and the error is logged.
         Dim cnn As String = modstrcnnBDPdv, n As Integer = Log().Length
-        modstrcnnBDPdv = "Data Source=127.0.0.1,1;User ID=sa;Password=x;Initial Catalog=BDPdv;POOLING=FALSE;Connect Timeout=2"
+        modstrcnnBDPdv = Ayuda.Cnn("BDNoExiste")
         Try
             Llamar(f, "Registrar_EyS")
         Finally
@@ -69,7 +69,7 @@ Public Class Mantenimiento
     <Fact>
     Public Sub Sin_BDPdv_la_lectura_de_parametros_no_aborta_el_arranque()
         Dim cnn As String = modstrcnnBDPdv
-        modstrcnnBDPdv = "Data Source=127.0.0.1,1;User ID=sa;Password=x;Initial Catalog=BDPdv;POOLING=FALSE;Connect Timeout=2"
+        modstrcnnBDPdv = Ayuda.Cnn("BDNoExiste")
         Try
             Dim f As New frmSvr_MenuPrincipal
             Llamar(f, "Leer_PrmPdv")
