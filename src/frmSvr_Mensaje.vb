@@ -3,7 +3,7 @@ Option Explicit On
 
 Public Class frmSvr_Mensaje
 
-    Private Sub frmPos_Mensaje_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmSvr_Mensaje_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         lblMsg.Text = mMsg1
         Me.Text = mMsg1Aut

@@ -22,7 +22,7 @@ Public Class frmSvr_MsgTemp
     ''' </summary>
     Dim intI As Integer
 
-    Private Sub frmPos_Mensaje_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSvr_MsgTemp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         lblMsg.Text = mMsg1
         Me.Text = mMsg1Aut
 
