@@ -50,7 +50,7 @@ Public Class frmSvr_BakSvr
                     objWriterBak.WriteLine(modClaveLicencia & txtInstanciaBak.Text, False)
                     objWriterBak.Close()
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
                     Return
                 End Try
                 Try
@@ -63,7 +63,7 @@ Public Class frmSvr_BakSvr
                     objWriterPdv.WriteLine(txtInstanciaPdv.Text, False)
                     objWriterPdv.Close()
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
                     Return
                 End Try
                 Beep()
@@ -74,7 +74,7 @@ Public Class frmSvr_BakSvr
                     Kill(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\SvrBak.txt")
                 Catch ex As FileNotFoundException
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                    MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
                     Return
                 End Try
                 txtInstanciaBak.Text = ""
