@@ -30,7 +30,7 @@ Public Class frmSvr_MsgTemp
         Select Case mintMsgAut
             Case 0
                 Try
-                    Me.BackgroundImage = Image.FromFile((Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\53.Bmp"))
+                    Me.BackgroundImage = Image.FromFile(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\53.Bmp")
                     lblMsg.BackColor = Color.Red
                     lblMsg.ForeColor = Color.White
                 Catch ex As Exception
@@ -42,7 +42,7 @@ Public Class frmSvr_MsgTemp
                     ' label green.
                     lblMsg.BackColor = Color.Green
                     lblMsg.ForeColor = Color.White
-                    Me.BackgroundImage = Image.FromFile((Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\52.Bmp"))
+                    Me.BackgroundImage = Image.FromFile(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\52.Bmp")
                 Catch ex As Exception
                 End Try
         End Select
