@@ -481,14 +481,14 @@ Module Engine
     Function Conv(v As Object, k As Char, scale As Integer) As Object
         If v Is Nothing OrElse IsDBNull(v) Then Return Nothing
         Dim dbl As Double
-        Dim num = TypeOf v Is Long OrElse TypeOf v Is Double OrElse Double.TryParse(Convert.ToString(v, Inv), NumberStyles.Float, Inv, dbl)
-        If num AndAlso Not TypeOf v Is String Then dbl = Convert.ToDouble(v)
+        Dim isNum = TypeOf v Is Long OrElse TypeOf v Is Double OrElse Double.TryParse(Convert.ToString(v, Inv), NumberStyles.Float, Inv, dbl)
+        If isNum AndAlso Not TypeOf v Is String Then dbl = Convert.ToDouble(v)
         Select Case k
-            Case "I"c, "L"c : Return If(TypeOf v Is Long, v, If(num, CObj(CLng(Math.Round(dbl))), Nothing))
-            Case "F"c : Return If(num, CObj(dbl), Nothing)
-            Case "B"c : Return If(num, CObj(dbl <> 0), Nothing)
+            Case "I"c, "L"c : Return If(TypeOf v Is Long, v, If(isNum, CObj(CLng(Math.Round(dbl))), Nothing))
+            Case "F"c : Return If(isNum, CObj(dbl), Nothing)
+            Case "B"c : Return If(isNum, CObj(dbl <> 0), Nothing)
             Case "D"c
-                If Not num Then Return Nothing
+                If Not isNum Then Return Nothing
                 Dim dc = If(TypeOf v Is String, Decimal.Parse(CStr(v), NumberStyles.Float, Inv), If(TypeOf v Is Long, CDec(CLng(v)), CDec(dbl)))
                 Return Math.Round(dc, scale, MidpointRounding.AwayFromZero)
             Case "T"c : Return ParseDate(v)
