@@ -22,7 +22,7 @@ Public Class frmSvr_MsgTemp
     ''' </summary>
     Dim intI As Integer
 
-    Private Sub frmPos_Mensaje_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSvr_MsgTemp_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         lblMsg.Text = mMsg1
         Me.Text = mMsg1Aut
 
@@ -30,7 +30,7 @@ Public Class frmSvr_MsgTemp
         Select Case mintMsgAut
             Case 0
                 Try
-                    Me.BackgroundImage = Image.FromFile((Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\53.Bmp"))
+                    Me.BackgroundImage = Image.FromFile(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\53.Bmp")
                     lblMsg.BackColor = Color.Red
                     lblMsg.ForeColor = Color.White
                 Catch ex As Exception
@@ -42,7 +42,7 @@ Public Class frmSvr_MsgTemp
                     ' label green.
                     lblMsg.BackColor = Color.Green
                     lblMsg.ForeColor = Color.White
-                    Me.BackgroundImage = Image.FromFile((Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\52.Bmp"))
+                    Me.BackgroundImage = Image.FromFile(Mid(CurDir(), 1, 2) & "\SierraDocs\Pdv\Botones\Planos\52.Bmp")
                 Catch ex As Exception
                 End Try
         End Select
