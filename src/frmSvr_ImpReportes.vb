@@ -301,18 +301,17 @@ Public Class frmSvr_ImpReportes
                             ' both modes.
                             cyrReporte6.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte6
-                            ' 5 selects PortableDocFormat in Crystal's ExportFormatType, which
-                            ' matches the .pdf name. In mode 0 the viewer already holds the report
-                            ' when the export runs. If the export throws, the outer Catch takes it
-                            ' and the report stays on screen with no file written.
-                            cyrReporte6.ExportToDisk(5, strReporte)
+                            ' PortableDocFormat matches the .pdf name. In mode 0 the viewer already
+                            ' holds the report when the export runs. If the export throws, the outer
+                            ' Catch takes it and the report stays on screen with no file written.
+                            cyrReporte6.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             ' The inner Catch keeps an export failure from skipping Me.Close(). In
                             ' mode 1 the form therefore closes whether or not the file was
                             ' written, and nothing reports the failure.
                             Try
                                 cyrReporte6.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte6.ExportToDisk(5, strReporte)
+                                cyrReporte6.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -335,11 +334,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte7.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte7
-                            cyrReporte7.ExportToDisk(5, strReporte)
+                            cyrReporte7.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte7.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte7.ExportToDisk(5, strReporte)
+                                cyrReporte7.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -422,11 +421,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte9.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte9
-                            cyrReporte9.ExportToDisk(5, strReporte)
+                            cyrReporte9.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte9.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte9.ExportToDisk(5, strReporte)
+                                cyrReporte9.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -454,11 +453,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte10.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte10
-                            cyrReporte10.ExportToDisk(5, strReporte)
+                            cyrReporte10.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte10.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte10.ExportToDisk(5, strReporte)
+                                cyrReporte10.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -487,11 +486,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -514,11 +513,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -541,11 +540,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -568,11 +567,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -595,11 +594,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -622,11 +621,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -649,11 +648,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -676,11 +675,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -703,11 +702,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -730,11 +729,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -759,11 +758,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -789,11 +788,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -816,11 +815,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte11.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte11
-                                    cyrReporte11.ExportToDisk(5, strReporte)
+                                    cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte11.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte11.ExportToDisk(5, strReporte)
+                                        cyrReporte11.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     Me.Close()
@@ -860,11 +859,11 @@ Public Class frmSvr_ImpReportes
                                 Case 0
                                     cyrReporte13.PrintOptions.PrinterName = mImpSvr
                                     CrystalReportViewer1.ReportSource = cyrReporte13
-                                    cyrReporte13.ExportToDisk(5, strReporte)
+                                    cyrReporte13.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
                                         cyrReporte13.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte13.ExportToDisk(5, strReporte)
+                                        cyrReporte13.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
                                     cyrReporte13.Close()
@@ -894,11 +893,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte13.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte13
-                            cyrReporte13.ExportToDisk(5, strReporte)
+                            cyrReporte13.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte13.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte13.ExportToDisk(5, strReporte)
+                                cyrReporte13.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -966,11 +965,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte15.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte15
-                            cyrReporte15.ExportToDisk(5, strReporte)
+                            cyrReporte15.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte15.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte15.ExportToDisk(5, strReporte)
+                                cyrReporte15.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -995,11 +994,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte17.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte17
-                            cyrReporte17.ExportToDisk(5, strReporte)
+                            cyrReporte17.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte17.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte17.ExportToDisk(5, strReporte)
+                                cyrReporte17.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1036,11 +1035,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte18.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte18
-                            cyrReporte18.ExportToDisk(5, strReporte)
+                            cyrReporte18.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte18.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte18.ExportToDisk(5, strReporte)
+                                cyrReporte18.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1063,11 +1062,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte19.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte19
-                            cyrReporte19.ExportToDisk(5, strReporte)
+                            cyrReporte19.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte19.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte19.ExportToDisk(5, strReporte)
+                                cyrReporte19.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1090,11 +1089,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte20.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte20
-                            cyrReporte20.ExportToDisk(5, strReporte)
+                            cyrReporte20.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte20.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte20.ExportToDisk(5, strReporte)
+                                cyrReporte20.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1119,11 +1118,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte21.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte21
-                            cyrReporte21.ExportToDisk(5, strReporte)
+                            cyrReporte21.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte21.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte21.ExportToDisk(5, strReporte)
+                                cyrReporte21.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1146,11 +1145,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte22.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte22
-                            cyrReporte22.ExportToDisk(5, strReporte)
+                            cyrReporte22.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte22.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte22.ExportToDisk(5, strReporte)
+                                cyrReporte22.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1173,11 +1172,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte23.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte23
-                            cyrReporte23.ExportToDisk(5, strReporte)
+                            cyrReporte23.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte23.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte23.ExportToDisk(5, strReporte)
+                                cyrReporte23.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1200,11 +1199,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte24.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte24
-                            cyrReporte24.ExportToDisk(5, strReporte)
+                            cyrReporte24.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte24.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte24.ExportToDisk(5, strReporte)
+                                cyrReporte24.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1227,11 +1226,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte25.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte25
-                            cyrReporte25.ExportToDisk(5, strReporte)
+                            cyrReporte25.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte25.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte25.ExportToDisk(5, strReporte)
+                                cyrReporte25.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1255,11 +1254,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte27.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte27
-                            cyrReporte27.ExportToDisk(5, strReporte)
+                            cyrReporte27.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte27.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte27.ExportToDisk(5, strReporte)
+                                cyrReporte27.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1283,11 +1282,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte29.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte29
-                            cyrReporte29.ExportToDisk(5, strReporte)
+                            cyrReporte29.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte29.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte29.ExportToDisk(5, strReporte)
+                                cyrReporte29.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1337,11 +1336,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte40.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte40
-                            cyrReporte40.ExportToDisk(5, strReporte)
+                            cyrReporte40.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte40.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte40.ExportToDisk(5, strReporte)
+                                cyrReporte40.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1364,11 +1363,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte42.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte42
-                            cyrReporte42.ExportToDisk(5, strReporte)
+                            cyrReporte42.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte42.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte42.ExportToDisk(5, strReporte)
+                                cyrReporte42.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1391,11 +1390,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte44.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte44
-                            cyrReporte44.ExportToDisk(5, strReporte)
+                            cyrReporte44.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte44.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte44.ExportToDisk(5, strReporte)
+                                cyrReporte44.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1418,11 +1417,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte45.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte45
-                            cyrReporte45.ExportToDisk(5, strReporte)
+                            cyrReporte45.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte45.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte45.ExportToDisk(5, strReporte)
+                                cyrReporte45.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1448,11 +1447,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte48.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte48
-                            cyrReporte48.ExportToDisk(5, strReporte)
+                            cyrReporte48.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte48.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte48.ExportToDisk(5, strReporte)
+                                cyrReporte48.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1478,11 +1477,11 @@ Public Class frmSvr_ImpReportes
                             ' Zoom(1) fits the page width in the viewer. Only cases 49, 50, 64 and
                             ' 67 set it, and only in mode 0, since nothing is displayed in mode 1.
                             CrystalReportViewer1.Zoom(1)
-                            cyrReporte49.ExportToDisk(5, strReporte)
+                            cyrReporte49.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte49.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte49.ExportToDisk(5, strReporte)
+                                cyrReporte49.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1506,11 +1505,11 @@ Public Class frmSvr_ImpReportes
                             cyrReporte50.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte50
                             CrystalReportViewer1.Zoom(1)
-                            cyrReporte50.ExportToDisk(5, strReporte)
+                            cyrReporte50.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte50.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte50.ExportToDisk(5, strReporte)
+                                cyrReporte50.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1538,11 +1537,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte53.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte53
-                            cyrReporte53.ExportToDisk(5, strReporte)
+                            cyrReporte53.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte53.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte53.ExportToDisk(5, strReporte)
+                                cyrReporte53.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1572,11 +1571,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte62.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte62
-                            cyrReporte62.ExportToDisk(5, strReporte)
+                            cyrReporte62.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte62.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte62.ExportToDisk(5, strReporte)
+                                cyrReporte62.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1602,11 +1601,11 @@ Public Class frmSvr_ImpReportes
                         Case 0
                             cyrReporte63.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte63
-                            cyrReporte63.ExportToDisk(5, strReporte)
+                            cyrReporte63.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte63.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte63.ExportToDisk(5, strReporte)
+                                cyrReporte63.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1633,11 +1632,11 @@ Public Class frmSvr_ImpReportes
                             cyrReporte64.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte64
                             CrystalReportViewer1.Zoom(1)
-                            cyrReporte64.ExportToDisk(5, strReporte)
+                            cyrReporte64.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte64.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte64.ExportToDisk(5, strReporte)
+                                cyrReporte64.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
@@ -1715,11 +1714,11 @@ Public Class frmSvr_ImpReportes
                             cyrReporte67.PrintOptions.PrinterName = mImpSvr
                             CrystalReportViewer1.ReportSource = cyrReporte67
                             CrystalReportViewer1.Zoom(1)
-                            cyrReporte67.ExportToDisk(5, strReporte)
+                            cyrReporte67.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                         Case 1
                             Try
                                 cyrReporte67.PrintOptions.PrinterName = mImpSvr
-                                cyrReporte67.ExportToDisk(5, strReporte)
+                                cyrReporte67.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                             Catch ex As Exception
                             End Try
                             Me.Close()
