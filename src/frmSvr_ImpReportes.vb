@@ -22,10 +22,6 @@ Public Class frmSvr_ImpReportes
     ''' layout. Between variants only the rows in modDataView, the title and the PDF name change.
     ''' </summary>
     Dim cyrReporte11 As New cyrVtaPlu 'VENTAS POR SUPER-CATEGORIA
-    ''' <summary>
-    ''' This field is the tips report used by case 13. Case 12 declares a local of the same name for
-    ''' a different report.
-    ''' </summary>
     Dim cyrReporte13 As New cyrAudPro 'AUDITORIA DE PROPINAS
     Dim cyrReporte15 As New cyrVtaDia 'VENTAS DEL DIA
     Dim cyrReporte17 As New cyrAudImp 'IMPRESION DE CUENTAS
@@ -838,36 +834,33 @@ Public Class frmSvr_ImpReportes
                     Case 6
                         Try
                             strRepPos = "07_VentasMroPos"
-                            ' This local has the same name as the form-level cyrReporte13 but is a
-                            ' different report class, cyrVtaNumPos. It hides the field only inside
-                            ' this Try block, so the tips report held in the field is left
-                            ' untouched. Because it is a local, the Closed handler reaches it only
+                            ' Because this report is a local, the Closed handler reaches it only
                             ' through the viewer, so mode 1 releases it here.
-                            Dim cyrReporte13 As New cyrVtaNumPos
+                            Dim cyrReporte12 As New cyrVtaNumPos
                             datTabla = modDataView.ToTable
-                            cyrReporte13.SetDataSource(datTabla)
-                            cyrReporte13.SetParameterValue("NombreEmpresa", mNomEmp)
-                            cyrReporte13.SetParameterValue("Titulo", "07  VENTAS  MESEROS  X  POS")
-                            cyrReporte13.SetParameterValue("Tarjeta", mEmp + " " + mNomEmpL)
-                            cyrReporte13.SetParameterValue("Terminal", "t" + mPos + "  L" + mLoc)
-                            cyrReporte13.SetParameterValue("Sucursal", mNomSuc)
+                            cyrReporte12.SetDataSource(datTabla)
+                            cyrReporte12.SetParameterValue("NombreEmpresa", mNomEmp)
+                            cyrReporte12.SetParameterValue("Titulo", "07  VENTAS  MESEROS  X  POS")
+                            cyrReporte12.SetParameterValue("Tarjeta", mEmp + " " + mNomEmpL)
+                            cyrReporte12.SetParameterValue("Terminal", "t" + mPos + "  L" + mLoc)
+                            cyrReporte12.SetParameterValue("Sucursal", mNomSuc)
                             ' TotVta is a parameter of cyrVtaNumPos only and takes mdecTotVta.
-                            cyrReporte13.SetParameterValue("TotVta", mdecTotVta)
-                            cyrReporte13.SetParameterValue("FechaVenta", "Ventas del día " + mdatFecVta.ToShortDateString)
+                            cyrReporte12.SetParameterValue("TotVta", mdecTotVta)
+                            cyrReporte12.SetParameterValue("FechaVenta", "Ventas del día " + mdatFecVta.ToShortDateString)
                             strReporte = mPathPdf + "Reps\" + strRepPos + ".pdf"
                             Select Case mPdf
                                 Case 0
-                                    cyrReporte13.PrintOptions.PrinterName = mImpSvr
-                                    CrystalReportViewer1.ReportSource = cyrReporte13
-                                    cyrReporte13.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
+                                    cyrReporte12.PrintOptions.PrinterName = mImpSvr
+                                    CrystalReportViewer1.ReportSource = cyrReporte12
+                                    cyrReporte12.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                 Case 1
                                     Try
-                                        cyrReporte13.PrintOptions.PrinterName = mImpSvr
-                                        cyrReporte13.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
+                                        cyrReporte12.PrintOptions.PrinterName = mImpSvr
+                                        cyrReporte12.ExportToDisk(ExportFormatType.PortableDocFormat, strReporte)
                                     Catch ex As Exception
                                     End Try
-                                    cyrReporte13.Close()
-                                    cyrReporte13.Dispose()
+                                    cyrReporte12.Close()
+                                    cyrReporte12.Dispose()
                                     Me.Close()
                             End Select
                         Catch ex As Exception
@@ -879,8 +872,6 @@ Public Class frmSvr_ImpReportes
                 Try
                     strRepPos = "19_Propinas"
                     datTabla = modDataView.ToTable
-                    ' This is the form-level field, not the local of the same name declared in
-                    ' case 12.
                     cyrReporte13.SetDataSource(datTabla)
                     cyrReporte13.SetParameterValue("NombreEmpresa", mNomEmp)
                     cyrReporte13.SetParameterValue("Titulo", "19  PROPINAS")
