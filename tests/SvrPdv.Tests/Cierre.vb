@@ -4,7 +4,7 @@ Imports System.Reflection
 Imports System.Reflection.Emit
 
 ''' <summary>
-''' Issue 7: the daily close, manual (menu) and automatic (Timer2). A close ends the program with End
+''' The daily close, manual (menu) and automatic (Timer2). A close ends the program with End
 ''' once it has started CiePdv, so each one runs in a child process whose Main calls Hijo: the window
 ''' behind the licence and the job's own entry. The test then reads what the close left behind.
 ''' </summary>

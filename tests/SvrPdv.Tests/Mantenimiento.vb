@@ -1,4 +1,4 @@
-''' <summary>Issue 10: hours to payroll at the close, the yearly statistics and the database upkeep at start.</summary>
+''' <summary>Hours to payroll at the close, the yearly statistics and the database upkeep at start.</summary>
 Public Class Mantenimiento
     Private Shared Sub Sql(ByVal bd As String, ByVal ParamArray lineas() As String)
         For Each s As String In lineas

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>The customer notes the close writes (issue 9): Verificar_Tickets and what it rests on.</summary>
+''' <summary>The customer notes the close writes: Verificar_Tickets and what it rests on.</summary>
 Public Class Notas
     Private Shared Sub Sql(ByVal ParamArray lineas() As String)
         For Each s As String In lineas
