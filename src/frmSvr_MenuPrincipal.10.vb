@@ -531,7 +531,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cnnBDSEG.ConnectionString = modstrcnnBDSeg
             cnnBDSEG.Open()
             strOpciones = "SELECT * FROM SegOpciones " & _
-                          "WHERE SegOpciones_ClaveUsuarioSistema = " & PreparaStr(CStr(strUsuarioSistema.ToString))
+                          "WHERE SegOpciones_ClaveUsuarioSistema = " & PreparaStr(strUsuarioSistema)
             cmdDatos = New SqlCommand(strOpciones, cnnBDSEG)
             darTemp = cmdDatos.ExecuteReader
             If darTemp.HasRows = True Then

@@ -216,7 +216,7 @@ Partial Public Class frmSvr_MenuPrincipal
         ' With no cancelled folios the message stays empty. Format "##0.00" always gives two
         ' decimals, so 1234.5 shows as 1234.50.
         If mTotFolCan > 0 Then
-            mMsgFolCan = "Folios Cancelados:     " & mTotFolCan.ToString & "    /    " & Format(mImpFolCan, "##0.00").ToString
+            mMsgFolCan = "Folios Cancelados:     " & mTotFolCan.ToString & "    /    " & Format(mImpFolCan, "##0.00")
         Else
             mMsgFolCan = ""
         End If

@@ -89,7 +89,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
     Private Sub Rep_27()
         modRep = 15
-        mTc = "TC:  " & Format(mdecTc, "##0.00").ToString
+        mTc = "TC:  " & Format(mdecTc, "##0.00")
         ' Groups sales by the first character of the PLU. PLUs whose first two characters are "88"
         ' or higher in string order, voided lines, lines marked "f", and PLUs with anything other
         ' than "0" at position 47 of PdvPlu_Vec are left out.
@@ -190,7 +190,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 If decPago = 0 Then
                     mCorteEmp = ""
                 Else
-                    mCorteEmp = mPropDes & "    " & Format(decPago, "##0.00").ToString
+                    mCorteEmp = mPropDes & "    " & Format(decPago, "##0.00")
                 End If
             End If
         End If

@@ -170,7 +170,7 @@ Partial Public Class frmSvr_MenuPrincipal
          fiA = New FileInfo(strSft)
          strVerFec = fiA.LastWriteTime.ToShortDateString
 
-         strVerFec = Format(CDate(strVerFec), "yyyyMMdd").ToString
+         strVerFec = Format(CDate(strVerFec), "yyyyMMdd")
          Grabar_Version()
       Catch ex As Exception
          strMsgLog = "ERROR 11 Leer_LicEnSvrSie - " & ex.Message.ToString
@@ -305,7 +305,7 @@ Partial Public Class frmSvr_MenuPrincipal
       Leer_Parametros()
 
       Try
-         lblFecBd.Text = Format(mdatFecVta, "dd-MMM-yyyy").ToUpper.ToString
+         lblFecBd.Text = Format(mdatFecVta, "dd-MMM-yyyy").ToUpper
       Catch ex As Exception
       End Try
 
@@ -371,7 +371,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
       strFecCie = datFecCie.ToShortDateString & " " & strHora
       datFecCie = CDate(strFecCie)
-      strFechaG = Format(datFecCie, "yyyyMMdd HH:mm:ss").ToString
+      strFechaG = Format(datFecCie, "yyyyMMdd HH:mm:ss")
 
       Me.BeginInvoke(invActualiza_Pantalla)
 
@@ -385,7 +385,7 @@ Partial Public Class frmSvr_MenuPrincipal
       strVerNum = FileVersionInfo.GetVersionInfo(strSft).FileVersion
       lblVersion.Text = "Versión  " & strVerNum & "  " & strVerFec
 
-      strNomPC = SystemInformation.ComputerName.ToString
+      strNomPC = SystemInformation.ComputerName
       Dim objVerUlt, objVerNum As System.Version
       If System.Version.TryParse(strUltVer, objVerUlt) AndAlso System.Version.TryParse(strVerNum, objVerNum) AndAlso objVerUlt > objVerNum Then
          lblNvaVer.Visible = True

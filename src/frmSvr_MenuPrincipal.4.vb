@@ -351,7 +351,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
         ' Four-digit year, month and day with no separators, then a 24-hour time, a form SQL
         ' Server reads the same under any language setting.
-        strFechaGc = Format(CDate(datFecCie), "yyyyMMdd HH:mm:ss").ToString
+        strFechaGc = Format(datFecCie, "yyyyMMdd HH:mm:ss")
 
         Try
             '---------------------------------------------------------------------------
@@ -367,7 +367,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Try
                 ' Shows datFecVta, not mdatFecVta, and a display failure does not stop the update
                 ' above from counting as done.
-                lblFecBd.Text = Format(datFecVta, "dd-MMM-yyyy").ToUpper.ToString
+                lblFecBd.Text = Format(datFecVta, "dd-MMM-yyyy").ToUpper
             Catch ex As Exception
             End Try
 

@@ -149,7 +149,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Verificar_Ctas()
             If davCta.Count > 0 Then
                 Try
-                    strMsgLog = "TIENE " & davCta.Count.ToString() & " CUENTAS ABIERTAS  -  NO AUTORIZADO " & Format(mdatFecVta, "dd-MMM-yyyy").ToUpper.ToString()
+                    strMsgLog = "TIENE " & davCta.Count.ToString() & " CUENTAS ABIERTAS  -  NO AUTORIZADO " & Format(mdatFecVta, "dd-MMM-yyyy").ToUpper
                 Catch ex As Exception
                     strMsgLog = "mdatFecVta  -  ToUpper"
                 End Try
@@ -265,8 +265,8 @@ Partial Public Class frmSvr_MenuPrincipal
             datFecCie = Now.AddDays(1)
         End If
 
-        strFechaG = Format(datFecVta, "yyyyMMdd").ToString
-        strFechaGc = Format(datFecCie, "yyyyMMdd").ToString
+        strFechaG = Format(datFecVta, "yyyyMMdd")
+        strFechaGc = Format(datFecCie, "yyyyMMdd")
 
         ' PdvPrm_StaFecVta is reset to "0" together with the new dates.
         strDatos = "UPDATE PdvPrm SET PdvPrm_FecVta = " & PreparaStr(strFechaG) _
@@ -437,7 +437,7 @@ Partial Public Class frmSvr_MenuPrincipal
     End Sub
     Private Sub Grabar_Version()
 
-        strFechaG = Format(datUltVer, "yyyyMMdd").ToString
+        strFechaG = Format(datUltVer, "yyyyMMdd")
         strPdv2 = "UPDATE PdvPrm SET PdvPrm_Version = " & PreparaStr(strVerNum) _
                 & " ,PdvPrm_FecVersion = " & PreparaStr(strVerFec) _
                 & " ,PdvPrm_UltVer = " & PreparaStr(strUltVer) _
