@@ -273,7 +273,6 @@ Partial Public Class frmSvr_MenuPrincipal
                 & " ,PdvPrm_FecCie = " & PreparaStr(strFechaGc) _
                 & " ,PdvPrm_StaFecVta = " & PreparaStr("0") & " WHERE PdvPrm_Cve = " & PreparaStr("0001")
         dapDatos.UpdateCommand = New SqlCommand(strDatos, cnnBDPdv)
-        strDatos = strDatos
         Actualiza_datos()
     End Sub
     ''' <summary>

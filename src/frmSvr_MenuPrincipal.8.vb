@@ -301,7 +301,6 @@ Partial Public Class frmSvr_MenuPrincipal
 
     Private Sub Actualizar_FechaBD()
         Asignar_conexion()
-        modstrcnnBDPdv = modstrcnnBDPdv
         Actualizar_Fecha()
     End Sub
 
