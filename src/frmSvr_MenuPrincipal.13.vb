@@ -13,7 +13,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ' Rows are read by position from tabCdx while the count comes from davCdx, so the view
             ' must list the table's rows in the same order for each total to land on its own
             ' account.
-            For Me.intI = 0 To davCdx.Count - 1
+            For intI = 0 To davCdx.Count - 1
                 Try
                     dr1 = dasCdx.Tables("tabCdx").Rows(intI)
                 Catch ex As Exception
@@ -198,7 +198,7 @@ Partial Public Class frmSvr_MenuPrincipal
         'Comisiones
         Calcular_Comision()
         mdecCms = 0
-        For Me.intJ = 0 To davCms.Count - 1
+        For intJ = 0 To davCms.Count - 1
             ' Reads the aCms values that Cargar_Cms wrote back into davCms.
             mdecCms = mdecCms + davCms(intJ).Item("aCms")
         Next
@@ -217,7 +217,7 @@ Partial Public Class frmSvr_MenuPrincipal
     Private Sub Exhibe_Pagos()
         cnnBDSum.ConnectionString = modstrcnnBDPdv
         cnnBDSum.Open()
-        For Me.intI = 0 To davPag.Count - 1
+        For intI = 0 To davPag.Count - 1
             decNet = 0
             decDls = 0
             Try
@@ -377,7 +377,7 @@ Partial Public Class frmSvr_MenuPrincipal
     Private Sub Cargar_Cms()
         ' One pass per employee abbreviation. Each pass reloads that employee's lines into davCdx2
         ' and writes the result back into aCms of the same row.
-        For Me.intI = 0 To davCms.Count - 1
+        For intI = 0 To davCms.Count - 1
             Try
                 strAbr = davCms(intI).Item("aAbr")
             Catch ex As Exception
@@ -402,7 +402,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
             '__________________________________________________
             decImp = 0
-            For Me.intJ = 0 To davCdx2.Count - 1
+            For intJ = 0 To davCdx2.Count - 1
                 Try
                     ' strHor must be set before Asignar_ComisionHorario runs, because bolStaHor is
                     ' checked right after it and decides whether the line counts.
