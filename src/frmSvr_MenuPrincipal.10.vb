@@ -249,7 +249,7 @@ Partial Public Class frmSvr_MenuPrincipal
             strDatos = strPdv
             Actualiza_datosInfoBd()
         Catch ex As Exception
-            strMsgLog = "ERROR 18 Borrar_Tabla - " & ex.Message.ToString
+            strMsgLog = "ERROR 18 Borrar_Tabla - " & ex.Message
             Grabar_ErrLog()
         Finally
             dapPdv.Dispose()
@@ -337,7 +337,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 ' space.
                 Process.Start(strPF & strDirSie & "\Punto de Venta\VtaPdv.exe", strClaveLicencia & " " & modSvrSql)
             Catch ex As Exception
-                strMsgLog = "ERROR 19 Iniciar VtaPdv - " & ex.Message.ToString
+                strMsgLog = "ERROR 19 Iniciar VtaPdv - " & ex.Message
                 Grabar_ErrLog()
             End Try
             ' The activity is recorded even if the start failed.
@@ -551,7 +551,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 strNombre = ""
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR 21 Leer_Opciones - " & ex.Message.ToString
+            strMsgLog = "ERROR 21 Leer_Opciones - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()

@@ -248,7 +248,7 @@ Partial Public Class frmSvr_MenuPrincipal
             davPag = dasPag.Tables("tabPag").DefaultView
 
         Catch ex As Exception
-            strMsgLog = "ERROR Leer_Pag - " & ex.Message.ToString
+            strMsgLog = "ERROR Leer_Pag - " & ex.Message
             Grabar_ErrLog()
         Finally
             dapPag.Dispose()

@@ -146,7 +146,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-            strMsgLog = "Rep_14 - " & ex.Message.ToString
+            strMsgLog = "Rep_14 - " & ex.Message
             Grabar_ErrLog()
             mdecTotCob = 0
             mdecTotAbi = 0
@@ -205,7 +205,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-            strMsgLog = "Calcular_FoliosCancelados - " & ex.Message.ToString
+            strMsgLog = "Calcular_FoliosCancelados - " & ex.Message
             Grabar_ErrLog()
             mImpFolCan = 0
             mTotFolCan = 0

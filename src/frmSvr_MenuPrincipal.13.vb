@@ -364,7 +364,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davCms = dasCms.Tables("tabCms").DefaultView
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Finally
             dapCms.Dispose()

@@ -562,7 +562,7 @@ Partial Public Class frmSvr_MenuPrincipal
             PruebaConexion_BDVip = ""
 
          Catch ex As Exception
-            strMsgLog = "ERROR PruebaConexion_BDVip - " & ex.Message.ToString
+            strMsgLog = "ERROR PruebaConexion_BDVip - " & ex.Message
             Grabar_ErrLog()
             PruebaConexion_BDVip = ex.Message
 
@@ -585,7 +585,7 @@ Partial Public Class frmSvr_MenuPrincipal
             PruebaConexion_BDCer = ""
 
          Catch ex As Exception
-            strMsgLog = "ERROR PruebaConexion_BDCer - " & ex.Message.ToString
+            strMsgLog = "ERROR PruebaConexion_BDCer - " & ex.Message
             Grabar_ErrLog()
             PruebaConexion_BDCer = ex.Message
 
@@ -608,7 +608,7 @@ Partial Public Class frmSvr_MenuPrincipal
             PruebaConexion_BDRfc = ""
 
          Catch ex As Exception
-            strMsgLog = "ERROR PruebaCOnexiin_BDRfc - " & ex.Message.ToString
+            strMsgLog = "ERROR PruebaCOnexiin_BDRfc - " & ex.Message
             Grabar_ErrLog()
             PruebaConexion_BDRfc = ex.Message
 

@@ -187,7 +187,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "ERROR 26 Leer_VectorAnos - " & ex.Message.ToString()
+            strMsgLog = "ERROR 26 Leer_VectorAnos - " & ex.Message
             Grabar_ErrLog()
         Finally
             Me.cmdDatos.Dispose()
@@ -262,7 +262,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 cnnBDPdvCnx.Open()
                 Return ""
             Catch ex As Exception
-                strMsgLog = "ERROR 02 PruebaConexion_BdPdv - " & ex.Message.ToString()
+                strMsgLog = "ERROR 02 PruebaConexion_BdPdv - " & ex.Message
                 Grabar_ErrLog()
                 Return ex.Message
             Finally
@@ -372,7 +372,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-            strMsgLog = "ERROR 03 Actualizar_FechaCierre - " & ex.Message.ToString()
+            strMsgLog = "ERROR 03 Actualizar_FechaCierre - " & ex.Message
             Grabar_ErrLog()
         Finally
             Me.dapPdv.Dispose()
@@ -393,7 +393,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Calcular_Trans()
             Verifica_ImpPdv()
         Catch ex As Exception
-            strMsgLog = "Actualiza_Pantalla - " & ex.Message.ToString()
+            strMsgLog = "Actualiza_Pantalla - " & ex.Message
             Grabar_ErrLog()
         End Try
     End Sub
@@ -419,7 +419,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR Verificar_Ctas - " & ex.Message.ToString()
+            strMsgLog = "ERROR Verificar_Ctas - " & ex.Message
             Grabar_ErrLog()
         Finally
             Me.dapCta.Dispose()
@@ -455,7 +455,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "ERROR 04 Exhibe_Pos - " & ex.Message.ToString()
+            strMsgLog = "ERROR 04 Exhibe_Pos - " & ex.Message
             Grabar_ErrLog()
         Finally
             Me.dapPos.Dispose()
@@ -497,7 +497,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "ERROR 05 ExhibeEmp - " & ex.Message.ToString()
+            strMsgLog = "ERROR 05 ExhibeEmp - " & ex.Message
             Grabar_ErrLog()
         Finally
             Me.dapEmp.Dispose()
@@ -539,7 +539,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "ERROR 06 ExhibeCta - " & ex.Message.ToString()
+            strMsgLog = "ERROR 06 ExhibeCta - " & ex.Message
             Grabar_ErrLog()
         Finally
             Me.dapCta.Dispose()

@@ -310,7 +310,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "ERROR 07 Leer_Parametros - " + ex.Message.ToString
+            strMsgLog = "ERROR 07 Leer_Parametros - " + ex.Message
             Grabar_ErrLog()
         Finally
             ' The connection is closed and disposed whether or not the read succeeded.
@@ -378,7 +378,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End If
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR Leer_DatGrl - " + ex.Message.ToString
+            strMsgLog = "ERROR Leer_DatGrl - " + ex.Message
             Grabar_ErrLog()
         Finally
             cmdPdv.Dispose()
@@ -415,7 +415,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 dapDatos.UpdateCommand = New SqlCommand(strDatos, cnnBDPdv2)
                 Actualiza_datos()
             Catch ex As Exception
-                strMsgLog = "ERROR Actualizar_Web - " + ex.Message.ToString
+                strMsgLog = "ERROR Actualizar_Web - " + ex.Message
                 Grabar_ErrLog()
             Finally
                 dapDatos.Dispose()

@@ -290,7 +290,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davImp = dasImp.Tables("tabImp").DefaultView
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR Leer_imp - " & ex.Message.ToString
+            strMsgLog = "ERROR Leer_imp - " & ex.Message
             Grabar_ErrLog()
         Finally
             dapImp.Dispose()
@@ -323,7 +323,7 @@ Partial Public Class frmSvr_MenuPrincipal
             bolCie = True
         Catch ex As Exception
             bolCie = False
-            strMsgLog = "ERROR 08 Reiniciar_Servidor - " & ex.Message.ToString
+            strMsgLog = "ERROR 08 Reiniciar_Servidor - " & ex.Message
             Grabar_ErrLog()
         End Try
         'Cerrar aplicacion 
@@ -355,7 +355,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 lblTran.Text = "Tr  0"
             End Try
         Catch ex As Exception
-            strMsgLog = "ERROR 20 Calcular_Trans - " & ex.Message.ToString
+            strMsgLog = "ERROR 20 Calcular_Trans - " & ex.Message
             Grabar_ErrLog()
         Finally
             cnnBDSum2.Close()
@@ -457,7 +457,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDPdv2)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 09 Actualiza_Datos - " & ex.Message.ToString
+            strMsgLog = "ERROR 09 Actualiza_Datos - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -475,7 +475,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = dapPdv2.UpdateCommand
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 09 Actualiza_Sta1 - " & ex.Message.ToString
+            strMsgLog = "ERROR 09 Actualiza_Sta1 - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -504,7 +504,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDPdv)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 10 Actualiza_Datos2 - " & ex.Message.ToString
+            strMsgLog = "ERROR 10 Actualiza_Datos2 - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -515,7 +515,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDPdvInfoBd)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 10 Actualiza_datosInfoBD - " & ex.Message.ToString
+            strMsgLog = "ERROR 10 Actualiza_datosInfoBD - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -526,7 +526,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdImp = New SqlCommand(strImp, cnnBDImp)
             cmdImp.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 10 Actualiza_DatosImp - " & ex.Message.ToString
+            strMsgLog = "ERROR 10 Actualiza_DatosImp - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdImp.Dispose()

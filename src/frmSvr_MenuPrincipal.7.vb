@@ -110,7 +110,7 @@ Partial Public Class frmSvr_MenuPrincipal
             grdPos.AllowUserToAddRows = False
             grdPos.ClearSelection()
         Catch ex As Exception
-            strMsgLog = "Asignar_PrmGrdPos - " & ex.Message.ToString
+            strMsgLog = "Asignar_PrmGrdPos - " & ex.Message
             Grabar_ErrLog()
         End Try
     End Sub
@@ -135,7 +135,7 @@ Partial Public Class frmSvr_MenuPrincipal
             grdEmp.AllowUserToAddRows = False
             grdEmp.ClearSelection()
         Catch ex As Exception
-            strMsgLog = "Actualiza_Pantalla - " & ex.Message.ToString
+            strMsgLog = "Actualiza_Pantalla - " & ex.Message
             Grabar_ErrLog()
         End Try
     End Sub
@@ -160,7 +160,7 @@ Partial Public Class frmSvr_MenuPrincipal
             grdCta.AllowUserToAddRows = False
             grdCta.ClearSelection()
         Catch ex As Exception
-            strMsgLog = "Asignar_PrmGrdCta - " & ex.Message.ToString
+            strMsgLog = "Asignar_PrmGrdCta - " & ex.Message
             Grabar_ErrLog()
         End Try
     End Sub
@@ -182,7 +182,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davPos2 = dasPos2.Tables("tabPos2").DefaultView
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR 12 Leer_Pos2 - " & ex.Message.ToString
+            strMsgLog = "ERROR 12 Leer_Pos2 - " & ex.Message
             Grabar_ErrLog()
         Finally
             dapPos2.Dispose()
@@ -229,7 +229,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End If
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR 13 Leer_PosNum - " & ex.Message.ToString
+            strMsgLog = "ERROR 13 Leer_PosNum - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdPosN.Dispose()
@@ -427,7 +427,7 @@ Partial Public Class frmSvr_MenuPrincipal
                                         strPosStaCnx = "0"
                                     End If
                                 Catch ex As Exception
-                                    strMsgLog = "ERROR 16a Actualizar_CnxPos - N:" & strNumPosCnx & "  Ip:" & strIpPosCnx & " - " & ex.Message.ToString
+                                    strMsgLog = "ERROR 16a Actualizar_CnxPos - N:" & strNumPosCnx & "  Ip:" & strIpPosCnx & " - " & ex.Message
                                     Grabar_ErrLog()
                                 End Try
 
@@ -440,7 +440,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     cnnBDPdvCnxPos.Dispose()
                     Threading.Thread.Sleep(intSleep)
                 Catch ex As Exception
-                    strMsgLog = "ERROR 16 Actualizar_CnxPos - N:" & strNumPosCnx & "  Ip:" & strIpPosCnx & " - " & ex.Message.ToString
+                    strMsgLog = "ERROR 16 Actualizar_CnxPos - N:" & strNumPosCnx & "  Ip:" & strIpPosCnx & " - " & ex.Message
                     Grabar_ErrLog()
                 Finally
                     cnnBDPdvCnxPos.Close()

@@ -278,7 +278,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ' Only success sets the flag; a failure leaves it as it was, unlike Respaldar_BDPdv.
             bolCierreDia = True
         Catch Err As Exception
-            strMsgLog = "ERROR 17 Respaldar BDenBak - " & Err.Message.ToString
+            strMsgLog = "ERROR 17 Respaldar BDenBak - " & Err.Message
             Grabar_ErrLog()
         End Try
     End Sub
@@ -293,7 +293,7 @@ Partial Public Class frmSvr_MenuPrincipal
             FileCopy(modPathBD & "\Pdv\" & strBDLdf, strPathBd & "\Bak\" & strBDPdv & strFechaBk & "_Log.LDF")
             bolCierreDia = True
         Catch Err As Exception
-            strMsgLog = "ERROR 17 Respaldar_BDPdv - " & Err.Message.ToString
+            strMsgLog = "ERROR 17 Respaldar_BDPdv - " & Err.Message
             Grabar_ErrLog()
             bolCierreDia = False
         End Try
@@ -335,7 +335,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     strEmail1 = ""
                 End Try
             Catch Err As Exception
-                strMsgLog = "ERROR Enviar_Respaldo - " & Err.Message.ToString
+                strMsgLog = "ERROR Enviar_Respaldo - " & Err.Message
                 Grabar_ErrLog()
             End Try
             If strEmail1 <> "" Then
@@ -410,7 +410,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         attached = New Attachment(strPath1)
                         .Attachments.Add(attached)
                     Catch Err As Exception
-                        strMsgLog = "ERROR 25 1.enviar_EmailBak - " & Err.Message.ToString
+                        strMsgLog = "ERROR 25 1.enviar_EmailBak - " & Err.Message
                         Grabar_ErrLog()
                     End Try
                 End With
@@ -494,7 +494,7 @@ Partial Public Class frmSvr_MenuPrincipal
                                     Try
                                         .AddFiles(strArch)
                                     Catch Err As Exception
-                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message
                                         Grabar_ErrLog()
                                     End Try
                                 Case Else
@@ -505,7 +505,7 @@ Partial Public Class frmSvr_MenuPrincipal
                                     Try
                                         .AddFiles(strArch)
                                     Catch Err As Exception
-                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+                                        strMsgLog = "ERROR Respaldar_BD - " & Err.Message
                                         Grabar_ErrLog()
                                     End Try
                                 Case Else
@@ -514,7 +514,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next
             End With
         Catch Err As Exception
-            strMsgLog = "ERROR Respaldar_BD - " & Err.Message.ToString
+            strMsgLog = "ERROR Respaldar_BD - " & Err.Message
             Grabar_ErrLog()
         Finally
             ' Closing in Finally writes out the archive even if adding a folder failed.
@@ -524,7 +524,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ' The copy into the year folder overwrites an existing file of the same name.
             File.Copy(strRuta & "\" & strBKaaaammdd, strPathBdBk & "\" & modAno & "\" & strBKaaaammdd, True)
         Catch Err As Exception
-            strMsgLog = "ERROR 24 Respaldar_BD - " & Err.Message.ToString
+            strMsgLog = "ERROR 24 Respaldar_BD - " & Err.Message
             Grabar_ErrLog()
         End Try
 
@@ -534,7 +534,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 ' is logged as ERROR 24.
                 File.Copy(strRuta & "\" & strBKaaaammdd, mSvrBak & "\BakPdv\" & modAno & "\" & strBKaaaammdd, False)
             Catch Err As Exception
-                strMsgLog = "ERROR 24 Respaldar_BD - " & Err.Message.ToString
+                strMsgLog = "ERROR 24 Respaldar_BD - " & Err.Message
                 Grabar_ErrLog()
             End Try
         End If

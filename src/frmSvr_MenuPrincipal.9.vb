@@ -61,7 +61,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End Select
             Next
         Catch ex As Exception
-            strMsgLog = "ERROR Respaldar_notas - " + ex.Message.ToString
+            strMsgLog = "ERROR Respaldar_notas - " + ex.Message
             Grabar_ErrLog()
             ' A broken archive is neither copied over the last good backup nor followed by the delete.
             Exit Sub
@@ -73,7 +73,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Try
             FileCopy(strRuta + "\" + strArch, Mid(CurDir(), 1, 2) + "\BakNotas\" + strArch)
         Catch ex As Exception
-            strMsgLog = "ERROR 24 Respaldar_notas - " + ex.Message.ToString
+            strMsgLog = "ERROR 24 Respaldar_notas - " + ex.Message
             Grabar_ErrLog()
         End Try
 
@@ -81,7 +81,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Try
                 FileCopy(strRuta + "\" + strArch, mSvrBak + "\BakPdv\" + modAno + "\" + strArch)
             Catch ex As Exception
-                strMsgLog = "ERROR 24 Respaldar_notas - " + ex.Message.ToString
+                strMsgLog = "ERROR 24 Respaldar_notas - " + ex.Message
                 Grabar_ErrLog()
             End Try
         End If
@@ -125,7 +125,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos.ExecuteNonQuery()
             bolCierreDia = True
         Catch ex As Exception
-            strMsgLog = "ERROR 22 Separar_BD - " + ex.Message.ToString
+            strMsgLog = "ERROR 22 Separar_BD - " + ex.Message
             Grabar_ErrLog()
             bolCierreDia = False
         Finally
@@ -165,7 +165,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos.ExecuteNonQuery()
             bolCierreDia = True
         Catch ex As Exception
-            strMsgLog = "ERROR 23 Adjuntar_BD - " + ex.Message.ToString
+            strMsgLog = "ERROR 23 Adjuntar_BD - " + ex.Message
             Grabar_ErrLog()
             bolCierreDia = False
         Finally
@@ -188,7 +188,7 @@ Partial Public Class frmSvr_MenuPrincipal
             FileCopy(modPathBD + "\Pdv\" + strBDLdf, strPathBd + "\Bak\" + strBDPdv + "_Log.LDF")
             bolCierreDia = True
         Catch ex As Exception
-            strMsgLog = "ERROR 17 Copiar_BD - " + ex.Message.ToString
+            strMsgLog = "ERROR 17 Copiar_BD - " + ex.Message
             Grabar_ErrLog()
             bolCierreDia = False
         End Try
@@ -214,13 +214,13 @@ Partial Public Class frmSvr_MenuPrincipal
                         Try
                             ZipForge.AddFiles(strArch)
                         Catch ex As Exception
-                            strMsgLog = "ERROR Respaldar CopSeg - " + ex.Message.ToString
+                            strMsgLog = "ERROR Respaldar CopSeg - " + ex.Message
                             Grabar_ErrLog()
                         End Try
                 End Select
             Next
         Catch ex As Exception
-            strMsgLog = "ERROR Respaldar CopSeg - " + ex.Message.ToString
+            strMsgLog = "ERROR Respaldar CopSeg - " + ex.Message
             Grabar_ErrLog()
         Finally
             ZipForge.CloseArchive()
@@ -229,13 +229,13 @@ Partial Public Class frmSvr_MenuPrincipal
         Try
             System.IO.File.Copy(strRuta + "\" & strBKaaaammdd, strPathCs + "\" + modAno + "\" & strBKaaaammdd, False)
         Catch ex As Exception
-            strMsgLog = "ERROR 24 Respaldar CopSeg - " + ex.Message.ToString
+            strMsgLog = "ERROR 24 Respaldar CopSeg - " + ex.Message
             Grabar_ErrLog()
         End Try
         Try
             System.IO.File.Copy(strRuta + "\" & strBKaaaammdd, strPathBdBk + "\" + modAno + "\" & strBKaaaammdd, False)
         Catch ex As Exception
-            strMsgLog = "ERROR 24 Respaldar CopSeg - " + ex.Message.ToString
+            strMsgLog = "ERROR 24 Respaldar CopSeg - " + ex.Message
             Grabar_ErrLog()
         End Try
         Borrar_BKPdv()
@@ -301,7 +301,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Catch ex As Exception
 
             ' Error al actualizar.
-            strMsgLog = strError + ex.Message.ToString
+            strMsgLog = strError + ex.Message
             Grabar_ErrLog()
             bolCierreDia = False
 
