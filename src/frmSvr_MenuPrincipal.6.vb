@@ -149,7 +149,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Verificar_Ctas()
             If davCta.Count > 0 Then
                 Try
-                    strMsgLog = "TIENE " & davCta.Count.ToString() & " CUENTAS ABIERTAS  -  NO AUTORIZADO " & Format(mdatFecVta, "dd-MMM-yyyy").ToUpper.ToString()
+                    strMsgLog = "TIENE " & davCta.Count.ToString() & " CUENTAS ABIERTAS  -  NO AUTORIZADO " & Format(mdatFecVta, "dd-MMM-yyyy").ToUpper
                 Catch ex As Exception
                     strMsgLog = "mdatFecVta  -  ToUpper"
                 End Try
@@ -265,15 +265,14 @@ Partial Public Class frmSvr_MenuPrincipal
             datFecCie = Now.AddDays(1)
         End If
 
-        strFechaG = Format(datFecVta, "yyyyMMdd").ToString
-        strFechaGc = Format(datFecCie, "yyyyMMdd").ToString
+        strFechaG = Format(datFecVta, "yyyyMMdd")
+        strFechaGc = Format(datFecCie, "yyyyMMdd")
 
         ' PdvPrm_StaFecVta is reset to "0" together with the new dates.
         strDatos = "UPDATE PdvPrm SET PdvPrm_FecVta = " & PreparaStr(strFechaG) _
                 & " ,PdvPrm_FecCie = " & PreparaStr(strFechaGc) _
                 & " ,PdvPrm_StaFecVta = " & PreparaStr("0") & " WHERE PdvPrm_Cve = " & PreparaStr("0001")
         dapDatos.UpdateCommand = New SqlCommand(strDatos, cnnBDPdv)
-        strDatos = strDatos
         Actualiza_datos()
     End Sub
     ''' <summary>
@@ -291,7 +290,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davImp = dasImp.Tables("tabImp").DefaultView
             End If
         Catch ex As Exception
-            strMsgLog = "ERROR Leer_imp - " & ex.Message.ToString
+            strMsgLog = "ERROR Leer_imp - " & ex.Message
             Grabar_ErrLog()
         Finally
             dapImp.Dispose()
@@ -324,7 +323,7 @@ Partial Public Class frmSvr_MenuPrincipal
             bolCie = True
         Catch ex As Exception
             bolCie = False
-            strMsgLog = "ERROR 08 Reiniciar_Servidor - " & ex.Message.ToString
+            strMsgLog = "ERROR 08 Reiniciar_Servidor - " & ex.Message
             Grabar_ErrLog()
         End Try
         'Cerrar aplicacion 
@@ -356,7 +355,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 lblTran.Text = "Tr  0"
             End Try
         Catch ex As Exception
-            strMsgLog = "ERROR 20 Calcular_Trans - " & ex.Message.ToString
+            strMsgLog = "ERROR 20 Calcular_Trans - " & ex.Message
             Grabar_ErrLog()
         Finally
             cnnBDSum2.Close()
@@ -437,7 +436,7 @@ Partial Public Class frmSvr_MenuPrincipal
     End Sub
     Private Sub Grabar_Version()
 
-        strFechaG = Format(datUltVer, "yyyyMMdd").ToString
+        strFechaG = Format(datUltVer, "yyyyMMdd")
         strPdv2 = "UPDATE PdvPrm SET PdvPrm_Version = " & PreparaStr(strVerNum) _
                 & " ,PdvPrm_FecVersion = " & PreparaStr(strVerFec) _
                 & " ,PdvPrm_UltVer = " & PreparaStr(strUltVer) _
@@ -458,7 +457,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDPdv2)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 09 Actualiza_Datos - " & ex.Message.ToString
+            strMsgLog = "ERROR 09 Actualiza_Datos - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -476,7 +475,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = dapPdv2.UpdateCommand
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 09 Actualiza_Sta1 - " & ex.Message.ToString
+            strMsgLog = "ERROR 09 Actualiza_Sta1 - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -505,7 +504,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDPdv)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 10 Actualiza_Datos2 - " & ex.Message.ToString
+            strMsgLog = "ERROR 10 Actualiza_Datos2 - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -516,7 +515,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDPdvInfoBd)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 10 Actualiza_datosInfoBD - " & ex.Message.ToString
+            strMsgLog = "ERROR 10 Actualiza_datosInfoBD - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -527,7 +526,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdImp = New SqlCommand(strImp, cnnBDImp)
             cmdImp.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "ERROR 10 Actualiza_DatosImp - " & ex.Message.ToString
+            strMsgLog = "ERROR 10 Actualiza_DatosImp - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdImp.Dispose()
