@@ -92,7 +92,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 mdecTotAbi = 0
             End Try
         Catch ex As Exception
-            strMsgLog = "Rep_29 - " & ex.Message.ToString
+            strMsgLog = "Rep_29 - " & ex.Message
             Grabar_ErrLog()
             mdecTotCob = 0
             mdecTotAbi = 0
@@ -323,7 +323,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 mdecTotAbi = 0
             End Try
         Catch ex As Exception
-            strMsgLog = "Rep_30 - " & ex.Message.ToString
+            strMsgLog = "Rep_30 - " & ex.Message
             Grabar_ErrLog()
             mdec94 = 0
             mCtas = 0

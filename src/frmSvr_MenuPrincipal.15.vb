@@ -349,7 +349,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next intI
 
             Catch ex As Exception
-                strMsgLog = "Cargar_GridPromotor - " & ex.Message.ToString
+                strMsgLog = "Cargar_GridPromotor - " & ex.Message
                 Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
@@ -409,7 +409,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-            strMsgLog = "Cargar_PorcRot - " & ex.Message.ToString
+            strMsgLog = "Cargar_PorcRot - " & ex.Message
             Grabar_ErrLog()
             decTotCan = 0.0
         Finally

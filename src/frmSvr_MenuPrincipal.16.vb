@@ -16,7 +16,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
         ' The exchange rate is shown with two decimals: 17.5 prints as "TC:  17.50".
-        mTc = "TC:  " + Format(mdecTc, "##0.00").ToString
+        mTc = "TC:  " + Format(mdecTc, "##0.00")
         modRep = 67
         mEmpleado = ""
         mCorteEmp = ""
@@ -115,7 +115,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -134,7 +134,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -155,7 +155,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -174,7 +174,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -193,7 +193,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -212,7 +212,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -231,7 +231,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -251,7 +251,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         .EndEdit()
                     End With
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
             End If
 
@@ -390,7 +390,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Asignar_Anv()
 
         strNomLx = "  Promedio por cuenta"
-        strNetx = Format(mPromCta, "##0.00").ToString
+        strNetx = Format(mPromCta, "##0.00")
         Asignar_Anv()
 
         Calcular_TiempoPromedio()
@@ -422,11 +422,11 @@ Partial Public Class frmSvr_MenuPrincipal
         End If
 
         strNomLx = "  Promedio por personas"
-        strNetx = Format(mPromPer, "##0.00").ToString
+        strNetx = Format(mPromPer, "##0.00")
         Asignar_Anv()
 
         strNomLx = "CORTESIAS Y DESCUENTOS"
-        strNetx = Format(mdecCortDesc, "##0.00").ToString
+        strNetx = Format(mdecCortDesc, "##0.00")
         Asignar_Anv()
 
         ' Only the first five rows of davTip are read. A missing row throws, which leaves the key
@@ -462,14 +462,14 @@ Partial Public Class frmSvr_MenuPrincipal
                 End Select
 
                 strNomLx = "  " + strNomLx
-                strNetx = Format(decDsc, "##0.00").ToString
+                strNetx = Format(decDsc, "##0.00")
                 Asignar_Anv()
             End If
 
         Next intI
 
         strNomLx = "CANCELACIONES"
-        strNetx = Format(mdecCanc, "##0.00").ToString
+        strNetx = Format(mdecCanc, "##0.00")
         Asignar_Anv()
 
         strNomLx = "  En cuentas"
@@ -481,7 +481,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Asignar_Anv()
 
         strNomLx = "TRANSFERENCIAS"
-        strNetx = Format(mdecTransf, "##0.00").ToString
+        strNetx = Format(mdecTransf, "##0.00")
         Asignar_Anv()
 
         strNomLx = "  Cuentas transferidas"
@@ -493,7 +493,7 @@ Partial Public Class frmSvr_MenuPrincipal
         Asignar_Anv()
 
         strNomLx = "PROPINAS"
-        strNetx = Format(mdecProEje, "##0.00").ToString
+        strNetx = Format(mdecProEje, "##0.00")
         Asignar_Anv()
 
         strNomLx = "  Porcentaje en tarjetas"
@@ -509,7 +509,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Asignar_Anv()
 
             strNomLx = "  Folios cancelados             " + mTotFolCan.ToString
-            strNetx = Format(mImpFolCan, "##0.00").ToString
+            strNetx = Format(mImpFolCan, "##0.00")
             Asignar_Anv()
 
             strNomLx = "  Forma de pago modificada"
@@ -568,7 +568,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 If decCorte = 0 Then
                     mCorteEmp = ""
                 Else
-                    mCorteEmp = mPropDes + "    " + Format(decPago, "##0.00").ToString
+                    mCorteEmp = mPropDes + "    " + Format(decPago, "##0.00")
                 End If
 
             End If
@@ -638,7 +638,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Exhibe_Ctas - " & ex.Message.ToString
+            strMsgLog = "Exhibe_Ctas - " & ex.Message
             Grabar_ErrLog()
             If Not davCdx.Table Is Nothing Then davCdx = davCdx.Table.Clone.DefaultView
         Finally
@@ -669,7 +669,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Exhibe_Ctas2 - " & ex.Message.ToString
+            strMsgLog = "Exhibe_Ctas2 - " & ex.Message
             Grabar_ErrLog()
             If Not davCdx2.Table Is Nothing Then davCdx2 = davCdx2.Table.Clone.DefaultView
         Finally

@@ -67,7 +67,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
-                strMsgLog = "Cargar_Grid - " & exc.Message.ToString
+                strMsgLog = "Cargar_Grid - " & exc.Message
                 Grabar_ErrLog()
             Finally
                 ' The connections are disposed here, so each load sets the connection string and
@@ -134,7 +134,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next
 
             Catch exc As Exception
-                strMsgLog = "Cargar_GridHora - " & exc.Message.ToString
+                strMsgLog = "Cargar_GridHora - " & exc.Message
                 Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
@@ -250,7 +250,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
-                strMsgLog = "Cargar_GridTipo - " & exc.Message.ToString
+                strMsgLog = "Cargar_GridTipo - " & exc.Message
                 Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
@@ -345,7 +345,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     End Try
                 Next
             Catch exc As Exception
-                strMsgLog = "Cargar_GridEmp - " & exc.Message.ToString
+                strMsgLog = "Cargar_GridEmp - " & exc.Message
                 Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()

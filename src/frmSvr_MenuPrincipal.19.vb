@@ -56,7 +56,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     Next
 
                 Catch ex As Exception
-                    strMsgLog = "Cargar_GridPro - " & ex.Message.ToString
+                    strMsgLog = "Cargar_GridPro - " & ex.Message
                     Grabar_ErrLog()
                 End Try
             Finally
@@ -132,7 +132,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
                     Next
                 Catch ex As Exception
-                    strMsgLog = "Cargar_GridTpo - " & ex.Message.ToString
+                    strMsgLog = "Cargar_GridTpo - " & ex.Message
                     Grabar_ErrLog()
                 End Try
             Finally
@@ -254,7 +254,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     Next
 
                 Catch ex As Exception
-                    strMsgLog = "Cargar_GridSku - " & ex.Message.ToString
+                    strMsgLog = "Cargar_GridSku - " & ex.Message
                     Grabar_ErrLog()
                 End Try
             Finally
@@ -300,7 +300,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                     Next
                 Catch ex As Exception
-                    strMsgLog = "Cargar_Porc - " & ex.Message.ToString
+                    strMsgLog = "Cargar_Porc - " & ex.Message
                     Grabar_ErrLog()
                 End Try
             Finally

@@ -128,7 +128,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     dtpFec.Value = datFecAnt
                 Catch ex As Exception
                     'error
-                    strMsgLog = "ERROR LblFecBd - " & ex.Message.ToString
+                    strMsgLog = "ERROR LblFecBd - " & ex.Message
                     Grabar_ErrLog()
                 End Try
 
@@ -147,7 +147,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
         Try
             ' lblFecBd_Click reads this text back with CDate, so the format must stay parseable.
-            lblFecBd.Text = Format$(mdatFecVta, "dd-MMM-yyyy").ToUpper.ToString
+            lblFecBd.Text = Format$(mdatFecVta, "dd-MMM-yyyy").ToUpper
         Catch ex As Exception
             'error
         End Try
@@ -158,7 +158,7 @@ Partial Public Class frmSvr_MenuPrincipal
         'Obtener la fecha correcta
         mdatFecVta = dtpFec.Value.Date
         ' Stored as yyyyMMdd in parameter row "0001".
-        strFechaG = Format$(dtpFec.Value.Date, "yyyyMMdd").ToString
+        strFechaG = Format$(dtpFec.Value.Date, "yyyyMMdd")
         strMsgLog = "MODIFICA FECHA DE VENTA  -  Ant " _
                   & datFecAnt.ToShortDateString & "   Nueva " _
                   & mdatFecVta.ToShortDateString & "  -  " _
@@ -213,7 +213,7 @@ Partial Public Class frmSvr_MenuPrincipal
             ' modSvrSql is passed to the printer program as its command-line argument.
             System.Diagnostics.Process.Start(strPF & strDirSie & "\Punto de Venta\ImpPdv.exe", modSvrSql)
         Catch ex As Exception
-            strMsgLog = "ERROR 19 Iniciar_ImpPdv - " & ex.Message.ToString
+            strMsgLog = "ERROR 19 Iniciar_ImpPdv - " & ex.Message
             Grabar_ErrLog()
         End Try
     End Sub
@@ -331,9 +331,9 @@ Partial Public Class frmSvr_MenuPrincipal
 
                         'Leer Fecha almacenada
                         Try
-                            strFecG = Format(mdatFecVta.Date, "yyyyMMdd").ToString
+                            strFecG = Format(mdatFecVta.Date, "yyyyMMdd")
                         Catch ex As Exception
-                            strFecG = Format(Now.Date, "yyyyMMdd").ToString
+                            strFecG = Format(Now.Date, "yyyyMMdd")
                         End Try
 
                         Try
@@ -444,7 +444,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Leer_EysPdv - " & ex.Message.ToString
+            strMsgLog = "Leer_EysPdv - " & ex.Message
             Grabar_ErrLog()
             davPdvEys = Nothing
         Finally
@@ -498,7 +498,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cmdDatos = New SqlCommand(strDatos, cnnBDNom)
             cmdDatos.ExecuteNonQuery()
         Catch ex As Exception
-            strMsgLog = "Actualiza_datosNom2 - " & ex.Message.ToString
+            strMsgLog = "Actualiza_datosNom2 - " & ex.Message
             Grabar_ErrLog()
         Finally
             cmdDatos.Dispose()
@@ -674,7 +674,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End If
 
             Catch ex As Exception
-                strMsgLog = "Verifica_ImpPdv - " & ex.Message.ToString
+                strMsgLog = "Verifica_ImpPdv - " & ex.Message
                 Grabar_ErrLog()
             End Try
         End If

@@ -91,7 +91,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End Try
             End If
         Catch exc As Exception
-            strMsgLog = "Leer_Tkt - " & exc.Message.ToString
+            strMsgLog = "Leer_Tkt - " & exc.Message
             Grabar_ErrLog()
         Finally
             cmdTkt2.Dispose()
@@ -124,7 +124,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 End Try
             End If
         Catch exc As Exception
-            strMsgLog = "Leer_Tkt - " & exc.Message.ToString
+            strMsgLog = "Leer_Tkt - " & exc.Message
             Grabar_ErrLog()
         Finally
             cmdTkt2.Dispose()
@@ -146,7 +146,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davTkt = dasTkt.Tables("tabTkt").DefaultView
             End If
         Catch exc As Exception
-            strMsgLog = "Exhibe_Tkts - " & exc.Message.ToString
+            strMsgLog = "Exhibe_Tkts - " & exc.Message
             Grabar_ErrLog()
             davTkt = New DataView
         Finally
@@ -175,7 +175,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davTkt = dasTkt.Tables("tabTkt").DefaultView
             End If
         Catch exc As Exception
-            strMsgLog = "Exhibe_Tkts - " & exc.Message.ToString
+            strMsgLog = "Exhibe_Tkts - " & exc.Message
             Grabar_ErrLog()
         Finally
             dapTkt.Dispose()
@@ -197,7 +197,7 @@ Partial Public Class frmSvr_MenuPrincipal
             Try
                 darTkt2 = cmdTkt2.ExecuteReader
             Catch exc As Exception
-                strMsgLog = "Leer_Tkt - " & exc.Message.ToString
+                strMsgLog = "Leer_Tkt - " & exc.Message
                 Grabar_ErrLog()
                 Exit Sub
             End Try
@@ -308,7 +308,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 bolExisteTkt = True
             End If
         Catch exc As Exception
-            strMsgLog = "Leer_Tkt - " & exc.Message.ToString
+            strMsgLog = "Leer_Tkt - " & exc.Message
             Grabar_ErrLog()
         Finally
             cmdTkt2.Dispose()

@@ -28,7 +28,7 @@ Partial Public Class frmSvr_MenuPrincipal
         strDesTel = ""
         strCertificado = ""
         strPuntos = ""
-        strFecn = Format(datFec, "dd/MM/yyyy").ToString
+        strFecn = Format(datFec, "dd/MM/yyyy")
         strMsg01 = "Venta del " & strFecn & " " & strHrc
 
         Try
@@ -43,9 +43,9 @@ Partial Public Class frmSvr_MenuPrincipal
         If Mid(strVecPos, 6, 1) = "1" Then
             Select Case Mid(strVecPos, 66, 1)
                 Case "1"
-                    strPropInc = "Tip Included       " & Format(decPro, "##0.00").ToString
+                    strPropInc = "Tip Included       " & Format(decPro, "##0.00")
                 Case Else
-                    strPropInc = "Propina Incluida   " & Format(decPro, "##0.00").ToString
+                    strPropInc = "Propina Incluida   " & Format(decPro, "##0.00")
             End Select
 
         Else
@@ -76,7 +76,7 @@ Partial Public Class frmSvr_MenuPrincipal
         End If
 
         If Mid(strVecPos, 18, 1) = "1" Then
-            strTipCam = "Tc:  " & Format(mdecTc, "###.00").ToString
+            strTipCam = "Tc:  " & Format(mdecTc, "###.00")
         Else
             strTipCam = ""
         End If
@@ -319,7 +319,7 @@ Partial Public Class frmSvr_MenuPrincipal
             rdTkt.ExportToDisk(ExportFormatType.PortableDocFormat, mRep)
         Catch ex As Exception
 
-            strMsgLog = "Crear_Tkt - " & ex.Message.ToString
+            strMsgLog = "Crear_Tkt - " & ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -341,7 +341,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
         Catch ex As Exception
 
-            strMsgLog = "Carga_Cdx - " & ex.Message.ToString
+            strMsgLog = "Carga_Cdx - " & ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -380,7 +380,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Leer_PosT - " + ex.Message.ToString
+            strMsgLog = "Leer_PosT - " + ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -415,7 +415,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Leer_EmpT - " + ex.Message.ToString
+            strMsgLog = "Leer_EmpT - " + ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -469,23 +469,23 @@ Partial Public Class frmSvr_MenuPrincipal
                 Case 1
                     decProSug = intPs1 / 100 * decTem
                     strDes = Mid(mVecPdv, 13, 2) & "%  " & mPs1
-                    strTot = Format(decProSug, "##0.00").ToString
+                    strTot = Format(decProSug, "##0.00")
                 Case 2
                     decProSug = intPs2 / 100 * decTem
                     strDes = Mid(mVecPdv, 15, 2) & "%  " & mPs2
-                    strTot = Format(decProSug, "##0.00").ToString
+                    strTot = Format(decProSug, "##0.00")
                 Case 3
                     decProSug = intPs3 / 100 * decTem
                     strDes = Mid(mVecPdv, 17, 2) & "%  " & mPs3
-                    strTot = Format(decProSug, "##0.00").ToString
+                    strTot = Format(decProSug, "##0.00")
                 Case 4
                     decProSug = intPs4 / 100 * decTem
                     strDes = Mid(mVecPdv, 19, 2) & "%  " & mPs4
-                    strTot = Format(decProSug, "##0.00").ToString
+                    strTot = Format(decProSug, "##0.00")
                 Case 5
                     decProSug = intPs5 / 100 * decTem
                     strDes = Mid(mVecPdv, 21, 2) & "%  " & mPs5
-                    strTot = Format(decProSug, "##0.00").ToString
+                    strTot = Format(decProSug, "##0.00")
             End Select
 
             If decProSug > 0 Then
@@ -505,7 +505,7 @@ Partial Public Class frmSvr_MenuPrincipal
             drNvo.EndEdit()
 
         Catch ex As Exception
-            strMsgLog = "Asignar_PropSug - " & ex.Message.ToString
+            strMsgLog = "Asignar_PropSug - " & ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -535,11 +535,11 @@ Partial Public Class frmSvr_MenuPrincipal
                 ' is set further down.
                 decSub = decSub62
                 decIva62 = decTotTot - decSub62
-                strTot = Format(decIva62, "##0.00").ToString
+                strTot = Format(decIva62, "##0.00")
             End If
 
         Else
-            strTot = Format(decIva, "##0.00").ToString
+            strTot = Format(decIva, "##0.00")
         End If
 
         Call Asignar_GridIva()
@@ -555,7 +555,7 @@ Partial Public Class frmSvr_MenuPrincipal
             drNvo.EndEdit()
 
         Catch ex As Exception
-            strMsgLog = "Asignar_GridIva - " & ex.Message.ToString
+            strMsgLog = "Asignar_GridIva - " & ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -571,7 +571,7 @@ Partial Public Class frmSvr_MenuPrincipal
         If Mid(strVecPos, 8, 1) = "1" Then
 
             strFoln = strFol
-            strFecn = Format(datFec, "MMddyy").ToString()
+            strFecn = Format(datFec, "MMddyy")
             Calcular_DigVer()
             strCodBarX = mSuc & strFoln & strFecn & intDig.ToString()
             mCodBar = strCodBarX
@@ -599,7 +599,7 @@ Partial Public Class frmSvr_MenuPrincipal
             davCodBar = dasCodBar.Tables("tabCodBar").DefaultView
 
         Catch ex As Exception
-            strMsgLog = "Leer_CodBar - " & ex.Message.ToString
+            strMsgLog = "Leer_CodBar - " & ex.Message
             Grabar_ErrLog()
 
         Finally
@@ -653,7 +653,7 @@ Partial Public Class frmSvr_MenuPrincipal
             drNvo.EndEdit()
 
         Catch ex As Exception
-            strMsgLog = "Cargar_Imagen - " & ex.Message.ToString
+            strMsgLog = "Cargar_Imagen - " & ex.Message
             Grabar_ErrLog()
 
         End Try

@@ -100,7 +100,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davTpo = dasTpo.Tables("tabTpo").DefaultView
             End If
         Catch ex As Exception
-            strMsgLog = "Exhibe_Tpo - " & ex.Message.ToString
+            strMsgLog = "Exhibe_Tpo - " & ex.Message
             Call Grabar_ErrLog()
         Finally
             dapTpo.Dispose()
@@ -123,7 +123,7 @@ Partial Public Class frmSvr_MenuPrincipal
             davMsg = New DataView
             davMsg = dasMsg.Tables("tabMsg").DefaultView
         Catch ex As Exception
-            strMsgLog = "Leer_Mensajes - " & ex.Message.ToString
+            strMsgLog = "Leer_Mensajes - " & ex.Message
             Call Grabar_ErrLog()
         Finally
             dapMsg.Dispose()

@@ -36,7 +36,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     If intDiaX > 1 Then
 
                         ' DIA ANTERIOR
-                        strFechaG = Format(mdatFecVta.AddDays(-1), "yyyyMMdd").ToString
+                        strFechaG = Format(mdatFecVta.AddDays(-1), "yyyyMMdd")
                         ' The date goes into the filter as eight digits: year, then month, then
                         ' day.
                         strSum = "SELECT SUM(avtImp) FROM vwAnvVtaTot WHERE avtFecha = " & PreparaStr(strFechaG)
@@ -256,7 +256,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Exhibe_Vtas - " & ex.Message.ToString
+            strMsgLog = "Exhibe_Vtas - " & ex.Message
             Grabar_ErrLog()
             ' A failed Fill leaves an empty view, not the rows of an earlier query.
             davSum = New DataView
@@ -632,7 +632,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
         Catch ex As Exception
             ' Errors are shown to the user instead of being raised to the caller.
-            MessageBox.Show(ex.Message.ToString)
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub

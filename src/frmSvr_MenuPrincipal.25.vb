@@ -26,7 +26,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davTip = dasTip.Tables("tabTip").DefaultView
             End If
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
             dapTip.Dispose()
             dasTip.Dispose()
@@ -47,7 +47,7 @@ Partial Public Class frmSvr_MenuPrincipal
             dapPag2.Fill(dasPag2, "tabPag2")
             davPag2 = dasPag2.Tables("tabPag2").DefaultView
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString)
+            MessageBox.Show(ex.Message)
         Finally
             dapPag2.Dispose()
             cnnBDPag2.Close()
@@ -65,7 +65,7 @@ Partial Public Class frmSvr_MenuPrincipal
             dapAnv.Fill(dasAnv, "tabAnv")
             davAnv = dasAnv.Tables("tabAnv").DefaultView
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString)
+            MessageBox.Show(ex.Message)
         Finally
             dapAnv.Dispose()
             cnnBDAnv2.Close()
@@ -92,7 +92,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 drvNvo.Item("aPor") = 0
                 drvNvo.EndEdit()
             Catch ex As Exception
-                MessageBox.Show(ex.Message.ToString)
+                MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -110,7 +110,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Stop)
         Finally
             dapCla.Dispose()
             dasCla.Dispose()
@@ -290,7 +290,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     ' which subtotal each class shows.
                     davCla(intI).Item("aSub") = decSubCla(intI)
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message.ToString)
+                    MessageBox.Show(ex.Message)
                 End Try
                 ' Only the first five rows are copied into mDsc1 to mDsc5; any further rows get a
                 ' subtotal in the view but feed no shared figure.

@@ -15,7 +15,7 @@ Partial Public Class frmSvr_MenuPrincipal
             dapEys.Fill(dasEys, "tabEys")
             davEys = dasEys.Tables("tabEys").DefaultView
         Catch ex As Exception
-            strMsgLog = "ERROR Leer_Eys - " & ex.Message.ToString
+            strMsgLog = "ERROR Leer_Eys - " & ex.Message
             Grabar_ErrLog()
         Finally
             dapEys.Dispose()
@@ -36,7 +36,7 @@ Partial Public Class frmSvr_MenuPrincipal
             cnnBDSum.Open()
             intCta = cnnBDSum.GetSchema("Tables").Select("TABLE_TYPE = 'BASE TABLE'").Length
         Catch ex As Exception
-            strMsgLog = "ERROR Leer_TabBas - " & ex.Message.ToString
+            strMsgLog = "ERROR Leer_TabBas - " & ex.Message
             Grabar_ErrLog()
         Finally
             cnnBDSum.Close()
