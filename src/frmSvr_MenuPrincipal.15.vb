@@ -334,7 +334,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                         If decTotVta <> 0.0 Then
                             ' Each promoter's share of sales, for example 250 of 1000 gives 25.
-                            dr1.Item("aPor") = CDec((decTot / decTotVta) * 100)
+                            dr1.Item("aPor") = (decTot / decTotVta) * 100
                         Else
                             dr1.Item("aPor") = 0
                         End If

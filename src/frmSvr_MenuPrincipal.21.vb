@@ -203,13 +203,13 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
             If darTkt2.HasRows AndAlso darTkt2.Read Then
                 Try
-                    decTotTot = CType(darTkt2.GetDecimal(40), Decimal)
+                    decTotTot = darTkt2.GetDecimal(40)
                 Catch exc As Exception
                     decTotTot = 0
                 End Try
                 decSubTot = decTotTot
                 Try
-                    decTotDeb = CType(darTkt2.GetDecimal(41), Decimal)
+                    decTotDeb = darTkt2.GetDecimal(41)
                 Catch exc As Exception
                     decTotDeb = 0
                 End Try
@@ -219,7 +219,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     mTip = "1"
                 End Try
                 Try
-                    decPro = CType(darTkt2.GetDecimal(30), Decimal)
+                    decPro = darTkt2.GetDecimal(30)
                 Catch exc As Exception
                     decPro = 0
                 End Try
@@ -238,37 +238,37 @@ Partial Public Class frmSvr_MenuPrincipal
                     decDlls = 0
                 End Try
                 Try
-                    strPosX = CType(darTkt2.GetString(3), String)
+                    strPosX = darTkt2.GetString(3)
                 Catch exc As Exception
                     strPosX = ""
                 End Try
                 strPos = strPosX
                 Leer_PosT()
                 Try
-                    strCtaX = CType(darTkt2.GetString(4), String).Trim
+                    strCtaX = darTkt2.GetString(4).Trim
                 Catch exc As Exception
                     strCtaX = ""
                 End Try
                 Try
-                    strHrc = CType(darTkt2.GetString(17), String)
+                    strHrc = darTkt2.GetString(17)
                 Catch exc As Exception
                     strHrc = ""
                 End Try
                 mHorImp = strHrc
                 Try
-                    datFec = CType(darTkt2.GetDateTime(2), Date)
+                    datFec = darTkt2.GetDateTime(2)
                 Catch exc As Exception
                     ' A missing or unreadable date falls back to today.
                     datFec = Today.Date
                 End Try
                 Try
-                    strEmpX = CType(darTkt2.GetString(14), String)
+                    strEmpX = darTkt2.GetString(14)
                 Catch exc As Exception
                     strEmpX = ""
                 End Try
                 Leer_EmpT()
                 Try
-                    strNomEmpC = CType(darTkt2.GetString(20), String).Trim
+                    strNomEmpC = darTkt2.GetString(20).Trim
                 Catch exc As Exception
                     strNomEmpC = ""
                 End Try
@@ -284,7 +284,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     strNot = ""
                 End Try
                 Try
-                    decCamMn = CType(darTkt2.GetDecimal(13), Decimal)
+                    decCamMn = darTkt2.GetDecimal(13)
                 Catch exc As Exception
                     decCamMn = 0
                 End Try
@@ -296,12 +296,12 @@ Partial Public Class frmSvr_MenuPrincipal
                     decCamDl = 0
                 End Try
                 Try
-                    decSub = CType(darTkt2.GetDecimal(10), Decimal)
+                    decSub = darTkt2.GetDecimal(10)
                 Catch exc As Exception
                     decSub = 0
                 End Try
                 Try
-                    decIva = CType(darTkt2.GetDecimal(11), Decimal)
+                    decIva = darTkt2.GetDecimal(11)
                 Catch exc As Exception
                     decIva = 0
                 End Try

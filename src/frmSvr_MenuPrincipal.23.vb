@@ -334,7 +334,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     Try
                         ' Ordinals 67, 75, 80 and 82 to 84 follow the column order of PdvPrm under
                         ' SELECT *. Adding or reordering columns there moves these reads.
-                        strSvrSql = CStr(darPdv.GetString(67)).Trim
+                        strSvrSql = darPdv.GetString(67).Trim
                     Catch ex As Exception
                         strSvrSql = ""
                     End Try
