@@ -14,7 +14,6 @@ Partial Public Class frmSvr_MenuPrincipal
 #End Region
 
     Private Sub Crear_Ticket()
-        Dim blnStaNR As Boolean = True
         Dim rdTkt As ReportDocument
         ' The note template is chosen from mBolStaNR. If cyrNotaC plus mForNot is missing, the
         ' "000" template is used instead.
@@ -93,7 +92,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         strRep = strPF & strDirSie & strDirPdv & "\cyrNotaC" & "000" & ".rpt"
                     End If
 
-                Case blnStaNR
+                Case True
                     If File.Exists(strRep) Then
                         strRep = strPF & strDirSie & strDirPdv & "\cyrNotaCN" & mForNot & ".rpt"
                     Else
