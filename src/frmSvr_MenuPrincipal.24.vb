@@ -347,13 +347,13 @@ Partial Public Class frmSvr_MenuPrincipal
 
             If IO.File.Exists(strArch1) Then
 
-                Dim intTam As New IO.FileInfo(strArch1)
+                Dim fiArch1 As New IO.FileInfo(strArch1)
 
                 ' The size is measured in megabytes only above 1024 KB, rounded to two decimals.
                 ' Example: 5,242,880 bytes is 5120 KB, giving 5.00. Anything at or under 1 MB
                 ' counts as 0, so it is never moved unless intMaxTam is negative.
-                If intTam.Length / 1024 > 1024 Then
-                    decTamArch = Math.Round(intTam.Length / 1024 / 1024, 2)
+                If fiArch1.Length / 1024 > 1024 Then
+                    decTamArch = Math.Round(fiArch1.Length / 1024 / 1024, 2)
                 Else
                     decTamArch = 0
                 End If
