@@ -611,9 +611,9 @@ Partial Public Class frmSvr_MenuPrincipal
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
         ' ShowDialog blocks until the print window closes, and the form is disposed afterwards.
-        Dim frmSvr_ImpReportes As New frmSvr_ImpReportes
-        frmSvr_ImpReportes.ShowDialog()
-        frmSvr_ImpReportes.Dispose()
+        Dim frmRep As New frmSvr_ImpReportes
+        frmRep.ShowDialog()
+        frmRep.Dispose()
 
     End Sub
     ''' <summary>
