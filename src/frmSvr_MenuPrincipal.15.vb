@@ -334,7 +334,7 @@ Partial Public Class frmSvr_MenuPrincipal
                         End Try
                         If decTotVta <> 0.0 Then
                             ' Each promoter's share of sales, for example 250 of 1000 gives 25.
-                            dr1.Item("aPor") = CDec((decTot / decTotVta) * 100)
+                            dr1.Item("aPor") = (decTot / decTotVta) * 100
                         Else
                             dr1.Item("aPor") = 0
                         End If
@@ -349,7 +349,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 Next intI
 
             Catch ex As Exception
-                strMsgLog = "Cargar_GridPromotor - " & ex.Message.ToString
+                strMsgLog = "Cargar_GridPromotor - " & ex.Message
                 Grabar_ErrLog()
             Finally
                 cnnBDSum.Close()
@@ -409,7 +409,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End Try
 
         Catch ex As Exception
-            strMsgLog = "Cargar_PorcRot - " & ex.Message.ToString
+            strMsgLog = "Cargar_PorcRot - " & ex.Message
             Grabar_ErrLog()
             decTotCan = 0.0
         Finally

@@ -100,7 +100,7 @@ Partial Public Class frmSvr_MenuPrincipal
                 davTpo = dasTpo.Tables("tabTpo").DefaultView
             End If
         Catch ex As Exception
-            strMsgLog = "Exhibe_Tpo - " & ex.Message.ToString
+            strMsgLog = "Exhibe_Tpo - " & ex.Message
             Call Grabar_ErrLog()
         Finally
             dapTpo.Dispose()
@@ -123,7 +123,7 @@ Partial Public Class frmSvr_MenuPrincipal
             davMsg = New DataView
             davMsg = dasMsg.Tables("tabMsg").DefaultView
         Catch ex As Exception
-            strMsgLog = "Leer_Mensajes - " & ex.Message.ToString
+            strMsgLog = "Leer_Mensajes - " & ex.Message
             Call Grabar_ErrLog()
         Finally
             dapMsg.Dispose()
@@ -334,7 +334,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     Try
                         ' Ordinals 67, 75, 80 and 82 to 84 follow the column order of PdvPrm under
                         ' SELECT *. Adding or reordering columns there moves these reads.
-                        strSvrSql = CStr(darPdv.GetString(67)).Trim
+                        strSvrSql = darPdv.GetString(67).Trim
                     Catch ex As Exception
                         strSvrSql = ""
                     End Try

@@ -36,7 +36,7 @@ Partial Public Class frmSvr_MenuPrincipal
                     If intDiaX > 1 Then
 
                         ' DIA ANTERIOR
-                        strFechaG = Format(mdatFecVta.AddDays(-1), "yyyyMMdd").ToString
+                        strFechaG = Format(mdatFecVta.AddDays(-1), "yyyyMMdd")
                         ' The date goes into the filter as eight digits: year, then month, then
                         ' day.
                         strSum = "SELECT SUM(avtImp) FROM vwAnvVtaTot WHERE avtFecha = " & PreparaStr(strFechaG)
@@ -256,7 +256,7 @@ Partial Public Class frmSvr_MenuPrincipal
             End If
 
         Catch ex As Exception
-            strMsgLog = "Exhibe_Vtas - " & ex.Message.ToString
+            strMsgLog = "Exhibe_Vtas - " & ex.Message
             Grabar_ErrLog()
             ' A failed Fill leaves an empty view, not the rows of an earlier query.
             davSum = New DataView
@@ -347,13 +347,13 @@ Partial Public Class frmSvr_MenuPrincipal
 
             If IO.File.Exists(strArch1) Then
 
-                Dim intTam As New IO.FileInfo(strArch1)
+                Dim fiArch1 As New IO.FileInfo(strArch1)
 
                 ' The size is measured in megabytes only above 1024 KB, rounded to two decimals.
                 ' Example: 5,242,880 bytes is 5120 KB, giving 5.00. Anything at or under 1 MB
                 ' counts as 0, so it is never moved unless intMaxTam is negative.
-                If intTam.Length / 1024 > 1024 Then
-                    decTamArch = Math.Round(intTam.Length / 1024 / 1024, 2)
+                If fiArch1.Length / 1024 > 1024 Then
+                    decTamArch = Math.Round(fiArch1.Length / 1024 / 1024, 2)
                 Else
                     decTamArch = 0
                 End If
@@ -632,7 +632,7 @@ Partial Public Class frmSvr_MenuPrincipal
 
         Catch ex As Exception
             ' Errors are shown to the user instead of being raised to the caller.
-            MessageBox.Show(ex.Message.ToString)
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
