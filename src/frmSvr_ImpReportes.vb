@@ -67,7 +67,7 @@ Public Class frmSvr_ImpReportes
     Dim strDirSie As String = "\Sistemas SIERRA"
     Dim strVecPlu, strDesC As String
 
-    Private Sub frmCnt_ImpReportes_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSvr_ImpReportes_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' PROCESSOR_ARCHITECTURE reports the architecture of the running process, so AMD64 appears
         ' only in a 64-bit process. That branch reads ProgramFiles(x86) to reach the 32-bit
         ' folder. A 32-bit process on 64-bit Windows sees x86 and reads ProgramFiles, which
@@ -105,7 +105,7 @@ Public Class frmSvr_ImpReportes
     ''' between, a different report object is closed and the one actually used is left open. Every
     ''' exception is swallowed, so closing the form never fails on a report that was never loaded.
     ''' </summary>
-    Private Sub frmCnt_ImpReportes_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
+    Private Sub frmSvr_ImpReportes_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         Try
             ' Cases with no statements have no form-level report object to release. Cases 8 and 12
             ' build their reports as locals inside ExhibeReporte and release the one the viewer
